@@ -1,0 +1,9 @@
+Public Class frmONCORAssistance
+
+    ''' <summary>
+    ''' Closing is the only action; this form returns nothing.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        Me.Close()
+    End Sub
+End Class
