@@ -773,7 +773,7 @@ Public Class CBaselineMixture
                         If Int(SampleSizeAtLocus / 2) <> (SampleSizeAtLocus / 2) Then Err.Raise(9999)
 
                         'loop over the number of simulated diploid fish to add to the sample
-                        For h = 0 To CInt(Me.SampleSizes(g, k) / 2)
+                        For h = 1 To CInt(Me.SampleSizes(g, k) / 2)
 
                             'select the first allele randomly in proportion to
                             'the observed allele frequencies in the population, (n + 1/a) / (N + 1)
@@ -1317,7 +1317,7 @@ Public Class CBaselineMixture
                     If Int(lngSampleSize / 2) <> lngSampleSize / 2 Then Err.Raise(9999)
 
                     'loop over the number of simulated diploid fish to add to the sample
-                    For l = 0 To CInt(Me.SampleSizes(j, k) / 2)
+                    For l = 1 To CInt(Me.SampleSizes(j, k) / 2)
 
                         'select the first allele randomly in proportion to
                         'the observed allele frequencies in the population, (n + 1/a) / (N + 1)
@@ -1578,7 +1578,7 @@ Public Class CBaselineMixture
 
         For k = 0 To Me.NGroups - 1
             For m = 0 To Me.NPopsPerReportingUnit(k) - 1
-                j = Me.PopsInGroups(m, k)
+                j = Me.PopsInGroups(k, m)
                 InGroup(j, k) = True
             Next m
         Next k
@@ -1668,7 +1668,7 @@ NextJ:
     ''' </summary>
     Public Function OpenMixtureGENEPOP(Optional ByVal strPath As String = "") As Boolean
 
-        Dim GENEPOPC As New CGENEPOPGenotypes
+        Dim GENEPOPC As New CGenotypesInSamples
         GENEPOPC.ReadGENEPOPFile(strPath)
 
 

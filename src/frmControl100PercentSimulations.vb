@@ -1,4 +1,4 @@
-Imports dornelor_library.Strings
+Imports kalinowski_library.Strings
 
 ''' <summary>
 ''' Settings dialog for 100% mixture simulations. The caller must set Control and Baseline before

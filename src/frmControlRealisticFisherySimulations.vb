@@ -139,7 +139,7 @@ Public Class frmControlRealisticFisherySimulations
         End With
 
         If ControlSaveFileDialog_SampleSizes.FileName <> "" Then
-            txtOutputFile.Text = dornelor_library.Strings.Strings_FileNameFromPath(ControlSaveFileDialog_SampleSizes.FileName)
+            txtOutputFile.Text = kalinowski_library.Strings.Strings_FileNameFromPath(ControlSaveFileDialog_SampleSizes.FileName)
             dInfo = System.IO.Directory.GetParent(ControlSaveFileDialog_SampleSizes.FileName)
             lblOutputFolder.Text = dInfo.Name
         End If
@@ -153,7 +153,7 @@ Public Class frmControlRealisticFisherySimulations
             .ShowDialog()
         End With
         If ControlOpenFileDialog.FileName <> "" Then
-            lblSampleSizeFile.Text = dornelor_library.Strings.Strings_FileNameFromPath(ControlOpenFileDialog.FileName)
+            lblSampleSizeFile.Text = kalinowski_library.Strings.Strings_FileNameFromPath(ControlOpenFileDialog.FileName)
             dInfo = System.IO.Directory.GetParent(ControlOpenFileDialog.FileName)
             lblSampleSizeFolder.Text = dInfo.Name
         End If
@@ -208,7 +208,7 @@ Public Class frmControlRealisticFisherySimulations
         End With
 
         If ControlOpenFileDialog_Fishery.FileName = "" Then Exit Sub
-        lblMixtureProportionsFile.Text = dornelor_library.Strings.Strings_FileNameFromPath(ControlOpenFileDialog_Fishery.FileName)
+        lblMixtureProportionsFile.Text = kalinowski_library.Strings.Strings_FileNameFromPath(ControlOpenFileDialog_Fishery.FileName)
         dInfo = System.IO.Directory.GetParent(ControlOpenFileDialog_Fishery.FileName)
         lblMixtureProportionsFolder.Text = dInfo.Name
         ' The labels already show the new file even when reading fails, and the list below keeps

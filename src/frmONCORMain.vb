@@ -1,7 +1,7 @@
-Imports dornelor_library
-Imports dornelor_library.Statistics
-Imports dornelor_library.FileProcedures
-Imports dornelor_library.Sorting
+Imports kalinowski_library
+Imports kalinowski_library.Statistics
+Imports kalinowski_library.FileProcedures
+Imports kalinowski_library.Sorting
 Imports System.Text
 ''' <summary>
 ''' The main window. It holds one loaded baseline, with its mixture and groups, in mData and runs
@@ -171,7 +171,7 @@ Public Class frmONCORMain
                         'ensure that the first element written is the index j
                         Dim strTestK_PopKey As String = strOut
                         Dim strFirstElement As String
-                        dornelor_library.Strings.Strings_GetNextString(strTestK_PopKey, strFirstElement, "TAB", "", "", "", "", "")
+                        kalinowski_library.Strings.Strings_GetNextString(strTestK_PopKey, strFirstElement, "TAB", "", "", "", "", "")
                         If CInt(strFirstElement) <> j Then
                             Err.Raise(9999)
                         End If
