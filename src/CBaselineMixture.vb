@@ -370,6 +370,7 @@ Public Class CBaselineMixture
         'we need to calculate the probabilities of the multilocus genotypes given each of j pops
         'just do it once and return it to the variable Px_m
 
+        MixtureAnalysis_EstimateMixtureProportions(Me) 'fills AlleleFrequenciesEstimated where DataMissing
         Px_m = Me.ProbabilityMultilocusGenotypesFromBaseline(strWhichFrequencies)
 
         Do

@@ -233,10 +233,9 @@ Public Class CGSISimulationControl
             Else
                 'Get the sample sizes
                 SampleSizesSameAsBaseline = False
-                ' This dialog gives the file path through a label's text rather than through its
-                ' open-file dialog.
-                SampleSizesFile = Strings_FileNameFromPath(frmControlTestDialog.lblSampleSizeFile.Text)
-                If ReadSampleSizesFromFile(frmControlTestDialog.lblSampleSizeFile.Text) = False Then
+                ' As in the other Prepare methods, the full path comes from the open-file dialog.
+                SampleSizesFile = Strings_FileNameFromPath(frmControlTestDialog.ControlOpenFileDialog.FileName)
+                If ReadSampleSizesFromFile(frmControlTestDialog.ControlOpenFileDialog.FileName) = False Then
                     Return False
                 End If
             End If

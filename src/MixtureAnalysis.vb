@@ -71,6 +71,8 @@ Module MixtureAnalysis
         Next pop
 
         Do
+            ProbD = BaselineAndMixture.ProbabilityMultilocusGenotypesFromBaseline("RM")
+            ProbGenotypes = BaselineAndMixture.ProbabilityMultilocusGenotypeInMixture(ProbDis, ProbD)
             ' G collects the largest, over populations, of the sum over individuals of ProbD(i,
             ' pop) / Term. At a fixed point of the proportion update every one of these sums
             ' equals the number of individuals.

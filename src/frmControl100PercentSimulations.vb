@@ -168,10 +168,10 @@ Public Class frmControl100PercentSimulations
     End Sub
 
     Private Sub chkPops_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPops.SelectedIndexChanged
-        ' Refreshes the flags of the checked items and the selected count after each click in the
-        ' list.
-        For Each PopNum As Integer In chkPops.CheckedIndices
-            Control.UsePop(PopNum) = True
+        ' Sets every population's flag from its check box, and the selected count, after each
+        ' click in the list.
+        For PopNum As Integer = 0 To chkPops.Items.Count - 1
+            Control.UsePop(PopNum) = chkPops.GetItemChecked(PopNum)
         Next
 
         lblNPops.Text = CStr(chkPops.CheckedIndices.Count) & " populations selected"
