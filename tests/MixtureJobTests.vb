@@ -40,9 +40,8 @@ Public Class MixtureJobTests
         Dim strFolder As String = TempFolder("groups.txt")
         Dim strPath As String = Path.Combine(strFolder, "groups.txt")
         File.WriteAllText(strPath, File.ReadAllText(strPath).Replace("PopC", "PopZ"))
-        Dim Shown As New List(Of String)
         Dim Result As Boolean = True
-        WithAnswers(Sub() Result = Data.ReadGroups(strPath), Press("OK", Shown))
+        WithAnswers(Sub() Result = Data.ReadGroups(strPath), Press("OK"))
         Assert.False(Result)
     End Sub
 

@@ -60,12 +60,11 @@ Public Class TestSupport
     End Sub
 
     ''' <summary>
-    ''' Presses the button of a message box, and keeps its text in Shown.
+    ''' Presses the button of a message box.
     ''' </summary>
-    Public Shared Function Press(ByVal strButton As String, Optional ByVal Shown As List(Of String) = Nothing) As Func(Of Form, Boolean)
+    Public Shared Function Press(ByVal strButton As String) As Func(Of Form, Boolean)
         Return Function(f As Form)
                    If Not f.GetType().Name.Contains("MessageBox") Then Return False
-                   If Shown IsNot Nothing Then Shown.Add(TextOf(f))
                    Return PressButton(f, strButton)
                End Function
     End Function
