@@ -70,18 +70,6 @@ Public Class TestSupport
     End Function
 
     ''' <summary>
-    ''' Types the reply into an input box and presses OK.
-    ''' </summary>
-    Public Shared Function Reply(ByVal strReply As String) As Func(Of Form, Boolean)
-        Return Function(f As Form)
-                   Dim Boxes = AllControls(f).OfType(Of TextBox)().ToArray()
-                   If f.GetType().Name.Contains("MessageBox") OrElse Boxes.Length <> 1 Then Return False
-                   Boxes(0).Text = strReply
-                   Return PressButton(f, "OK")
-               End Function
-    End Function
-
-    ''' <summary>
     ''' Hands a window of type T to the action.
     ''' </summary>
     Public Shared Function Fill(Of T As Form)(ByVal Action As Action(Of T)) As Func(Of Form, Boolean)
