@@ -15,6 +15,31 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub CloseBaseline_ClearsTheBaselineAndTheTabs()
+        Dim Main As New frmONCORMain
+        Dim DataField = GetType(frmONCORMain).GetField("mData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        DataField.SetValue(Main, OpenBaseline("baseline.txt"))
+        Main.rtbBaseline.Text = "baseline"
+        Main.rtbOutput.Text = "output"
+        Main.CloseBaselineToolStripMenuItem.PerformClick()
+        Assert.Null(DataField.GetValue(Main))
+        Assert.Equal("", Main.rtbBaseline.Text & Main.rtbOutput.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CopySelectedText_CopiesTheSelectionOfTheFocusedBox()
+        Dim Main As New frmONCORMain
+        Main.Show()
+        Main.tabsData.SelectedTab = Main.tabOutput
+        Main.rtbOutput.Text = "PopA 0.5952"
+        Main.ActiveControl = Main.rtbOutput
+        Main.rtbOutput.Select(0, 4)
+        Main.CopySelectedTextToClipboardToolStripMenuItem.PerformClick()
+        Assert.Equal("PopA", Clipboard.GetText())
+        Main.Close()
+    End Sub
+
+    <Fact>
     Public Sub SelectPops_OKGivesCheckedAndCancelRaises()
         Dim Picker As New frmSelectPops With {.NPopsTotal = 3, .PopIDs = {"PopA", "PopB", "PopC"}}
         Picker.Show()
