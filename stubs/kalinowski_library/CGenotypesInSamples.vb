@@ -21,6 +21,8 @@ Public Class CGenotypesInSamples
     Protected mGenotypes(,,,) As Integer
     Protected mIndIDs(,) As String
     Protected mNIndsPerPop() As Integer
+    Private mDataMissing(,) As Boolean
+    Private mDataMissingSampleSizes(,) As Integer 'the sample sizes mDataMissing was built from
     Private mFileName As String
     Private mID As String
 
@@ -125,17 +127,21 @@ Public Class CGenotypesInSamples
     End Property
 
     ''' <summary>
-    ''' True where no fish of the population is typed at the locus (sample size 0).
+    ''' True where no fish of the population is typed at the locus (sample size 0). Built once for
+    ''' each sample-size array, since the genotype probabilities read it for every fish.
     ''' </summary>
     Public ReadOnly Property DataMissing() As Boolean(,)
         Get
-            Dim Missing(mNPops - 1, mNLoci - 1) As Boolean
-            For i As Integer = 0 To mNPops - 1
-                For k As Integer = 0 To mNLoci - 1
-                    Missing(i, k) = (mSampleSizes(i, k) = 0)
+            If mDataMissingSampleSizes IsNot mSampleSizes Then
+                ReDim mDataMissing(mNPops - 1, mNLoci - 1)
+                For i As Integer = 0 To mNPops - 1
+                    For k As Integer = 0 To mNLoci - 1
+                        mDataMissing(i, k) = (mSampleSizes(i, k) = 0)
+                    Next
                 Next
-            Next
-            Return Missing
+                mDataMissingSampleSizes = mSampleSizes
+            End If
+            Return mDataMissing
         End Get
     End Property
 
