@@ -7,7 +7,7 @@ Public Class frmControlWizard_BaselineN
     Public blnOK As Boolean
 
 
-    Private Sub btnSameAsBaseline_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnSameAsBaseline_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSameAsBaseline.CheckedChanged
 
         txtBaselineN.Text = vbNullString
         txtBaselineN.Visible = False

@@ -101,6 +101,8 @@ Public Class DialogTests
         Assert.False(Wizard.txtBaselineN.Visible)
         Wizard.btnConstantSize.Checked = True
         Assert.True(Wizard.txtBaselineN.Visible)
+        Wizard.btnSameAsBaseline.Checked = True
+        Assert.False(Wizard.txtBaselineN.Visible)
         Wizard.cmdOK.PerformClick()
         Assert.True(Wizard.blnOK)
     End Sub
