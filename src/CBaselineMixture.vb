@@ -370,7 +370,7 @@ Public Class CBaselineMixture
         'we need to calculate the probabilities of the multilocus genotypes given each of j pops
         'just do it once and return it to the variable Px_m
 
-        MixtureAnalysis_EstimateMixtureProportions(Me) 'fills AlleleFrequenciesEstimated where DataMissing
+        If Me.DataMissing.Cast(Of Boolean).Contains(True) Then MixturesAnalysis_GEMProportions(Me) 'fills AlleleFrequenciesEstimated where DataMissing
         Px_m = Me.ProbabilityMultilocusGenotypesFromBaseline(strWhichFrequencies)
 
         Do
@@ -508,7 +508,7 @@ Public Class CBaselineMixture
                                     Else
                                         dblGenotypeProb = 2 * (lngC1 + (1 / NAll)) * (lngC2 + (1 / NAll)) / ((lngSampleSize + 1) * (lngSampleSize + 2))
                                     End If
-                                Case "REDUCEDVARIANCE" 'using the reduced variance frequencies
+                                Case "RV" 'using the reduced variance frequencies
 
                                     If a = b Then
                                         dblGenotypeProb = AlleleFrequencies_ReducedVar(j, k, a) ^ 2
@@ -753,7 +753,7 @@ Public Class CBaselineMixture
         End Select
 
         Select Case strWhichMethod
-            Case "ANDERSON"
+            Case "ANDERSON", "NONE"
                 For g = 0 To mNPops - 1 'loop over all pops in baseline mixture 
                     For k = 0 To mNLoci - 1 'loop over all loci
                         For i = 0 To mNAlleles(k) - 1 'loop over all alleles
@@ -937,7 +937,7 @@ Public Class CBaselineMixture
             For k = 0 To Me.NLoci - 1
 
 
-                If strWhichMethod = "ANDERSON" Then
+                If strWhichMethod = "ANDERSON" Or strWhichMethod = "NONE" Then
 
                     'for each mixture individual, first remove the allele from the sample before choosing
                     'the second allele
@@ -947,7 +947,7 @@ Public Class CBaselineMixture
                     tempRand1 = kalinowski_library.RandomNumbers.RandomDouble()
 
 
-                    ' ANDERSON draws both alleles from the observed counts without replacement.
+                    ' ANDERSON and NONE draw both alleles from the observed counts without replacement.
                     ' Example: with 3 copies of allele a among 10, the first draw has 3/10 and a
                     ' repeat of a on the second draw has 2/9.
                     For a = 0 To Me.NAlleles(k) - 1
@@ -2039,6 +2039,7 @@ NextJ:
                     MixtureProportionsParametric(PopIndex) = CDbl(strProportion)
                 Catch ex As Exception
                     Windows.Forms.MessageBox.Show("There was a problem reading the mixture proportion associated with " & strPopID & "." & vbNewLine & vbNewLine & "The file was not opened.", "", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Hand)
+                    Return False
                 End Try
             Next i
 

@@ -335,6 +335,7 @@ Public Class CGSISimulationControl
                 FisheryProportionsControl(PopNumber) = dblMixture
             Catch
                 MessageBox.Show("There was a problem reading the mixture proportion associated with " & strName & "." & ControlChars.NewLine & ControlChars.NewLine & "The file was not opened.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return False
             End Try
 
 
@@ -345,10 +346,11 @@ Public Class CGSISimulationControl
         For CPops = 0 To Baseline.NPops - 1
             dblMixtureSum = dblMixtureSum + FisheryProportionsControl(CPops)
         Next
-        ' The proportions must add up to a whole number. A sum of 1 is read as fractions and
-        ' leaves NMixture unchanged. A sum of 2 or more is read as fish counts and becomes
-        ' NMixture; for example, counts of 50, 30 and 20 set NMixture to 100.
-        If Int(dblMixtureSum) <> dblMixtureSum Then
+        ' The proportions must add up to a whole number, up to rounding (0.7 + 0.2 + 0.1 gives
+        ' 0.99999999999999989). A sum of 1 is read as fractions and leaves NMixture unchanged. A
+        ' sum of 2 or more is read as fish counts and becomes NMixture; for example, counts of
+        ' 50, 30 and 20 set NMixture to 100.
+        If Math.Abs(dblMixtureSum - Math.Round(dblMixtureSum)) > 0.0001 Then
             MessageBox.Show("The mixture proportions in a FISHERY file must sum to 1.0 or some other integer.", "ONCOR", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return False
         Else

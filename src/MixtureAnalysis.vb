@@ -16,6 +16,8 @@ Module MixtureAnalysis
                 End If
             Next pop
         Next Locus
+        ' With every population typed at every locus, the conditional-gradient search is used.
+        Return MixturesAnalysis_CG_EstimateProportions(BaselineAndMixture)
 
     End Function
 
@@ -62,9 +64,10 @@ Module MixtureAnalysis
                     Next k
                 Else
                     For k = 0 To NumberOfAlleles(locus) - 1
-                        ' Pairs with data are set to -1 here, and the update loop below rewrites
-                        ' only pairs flagged as missing.
-                        BaselineAndMixture.AlleleFrequenciesEstimated(pop, locus, k) = -1.0#
+                        ' Pairs with data take the baseline's own estimates, (count + 1/a) / (n +
+                        ' 1) as in the RM probabilities, and the update loop below rewrites only
+                        ' pairs flagged as missing.
+                        BaselineAndMixture.AlleleFrequenciesEstimated(pop, locus, k) = BaselineAndMixture.AlleleFrequencies_NonZero(pop, locus, k)
                     Next k
                 End If
             Next locus
@@ -146,10 +149,10 @@ Module MixtureAnalysis
                                 LOOKGOOD = 0
                                 For Checker = 0 To NumberOfPopulations - 1
                                     If a = b Then
-                                        LOOKGOOD = LOOKGOOD + (ProbDis(pop) * (BaselineAndMixture.AlleleFrequenciesEstimated(pop, locus, a) ^ 2))
+                                        LOOKGOOD = LOOKGOOD + (ProbDis(Checker) * (BaselineAndMixture.AlleleFrequenciesEstimated(Checker, locus, a) ^ 2))
                                     End If
                                     If a <> b Then
-                                        LOOKGOOD = LOOKGOOD + ProbDis(pop) * 2 * BaselineAndMixture.AlleleFrequenciesEstimated(pop, locus, a) * BaselineAndMixture.AlleleFrequenciesEstimated(pop, locus, b)
+                                        LOOKGOOD = LOOKGOOD + ProbDis(Checker) * 2 * BaselineAndMixture.AlleleFrequenciesEstimated(Checker, locus, a) * BaselineAndMixture.AlleleFrequenciesEstimated(Checker, locus, b)
                                     End If
                                 Next Checker
                                 Term = G / LOOKGOOD
@@ -224,6 +227,7 @@ SkipIN:
         For n = 0 To NumberOfStocks - 1
             P_vector(n) = 1 / NumberOfStocks
         Next n
+        ProbGenotypes = BaselineAndMixture.ProbabilityMultilocusGenotypesFromBaseline("RM") 'A(i, j), the probability of fish i's genotype in population j
 Step2:
         s_vector_temp = MixturesAnalysis_CG_s_tilde(NumberOfIndividuals, NumberOfStocks, P_vector, ProbGenotypes) 'Find s_tilde vector = descent direction in Jorde and Ryman (2007)
         s_vector = s_vector_temp
@@ -285,7 +289,7 @@ Step5:
             'this calculates the conjugate direction
             'taking into account that lambda_opt has already been chosen to find the
             'largest step
-            s_vector(n) = new_g_function_eval(n) + epsilon * s_vector_temp(n)
+            s_vector(n) = new_g_function_eval(n) + epsilon * s_vector(n)
             'equation (22) in Jorde and Ryman (2007)
         Next n
         ' Keeps the new squared norm and gradient as the old ones for the next pass.
@@ -296,13 +300,17 @@ Step5:
         If lambda = -1 Then
             GoTo abort1
         End If
+        ' The base point is kept, as at Step3_4, so a retry does not start from rejected values.
+        For n = 0 To NumberOfStocks - 1
+            epsilon_vector_temp(n) = System.Math.Sqrt(P_vector(n))
+        Next n
 
 Step2a:
         'same as the Step3_4 above (i.e. the first iteration in step two.)
         While True
             sum_new_g = 0
             For n = 0 To NumberOfStocks - 1
-                new_g_vector(n) = System.Math.Sqrt(P_vector(n)) + (0.99) ^ (PreviousLambda) * lambda * s_vector(n)
+                new_g_vector(n) = epsilon_vector_temp(n) + (0.99) ^ (PreviousLambda) * lambda * s_vector(n)
                 ' equation (19) in Jorde and Ryman (2007) in here to get new allele frequencies
                 sum_new_g = sum_new_g + (new_g_vector(n)) ^ 2
             Next n
@@ -544,8 +552,8 @@ Abort:
                     'Next two lines calculate the derivative of LN(B_not_function) with respect to P(population)
                     s_tildeSumation(Population) = s_tildeSumation(Population) + ProbGenotypes(individual, Population) / expectation
                 Else ' this is added in case a#(individual,population) has been set to zero just above.
-                    ' when tempnorm is 0 then the derivative of LN(B_not_function) is 0, so...
-                    s_tildeSumation(Population) = 0
+                    ' when tempnorm is 0 then the derivative of LN(B_not_function) is 0, so this
+                    ' individual adds nothing to the sum, as in Support.
                 End If
             Next individual
         Next Population

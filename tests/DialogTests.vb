@@ -121,6 +121,11 @@ Public Class DialogTests
         Assert.Equal(1 / 6, Data.MixtureProportionsParametric(2), 9)
         WithAnswers(Sub() Result = Data.ReadCONTROLFile(DataPath("fishery_counts.txt")), Press("No"))
         Assert.False(Result)
+        ' a proportion that is not a number: the file is not opened
+        Dim strPath As String = Path.Combine(TempFolder(), "fishery.txt")
+        File.WriteAllText(strPath, "Fishery" & vbLf & "PopA" & vbTab & "0.5" & vbLf & "PopB" & vbTab & "half" & vbLf & "PopC" & vbTab & "0.5" & vbLf)
+        WithAnswers(Sub() Result = Data.ReadCONTROLFile(strPath), Press("OK"))
+        Assert.False(Result)
     End Sub
 
 End Class

@@ -23,7 +23,20 @@ Public Class MixtureJobTests
         Assert.Equal(Estimates(2), Groups(1), 9)
         ' eight of the twelve fish were drawn from PopA's frequencies, four from PopC's
         Assert.True(Estimates(0) > 0.45, String.Join(" ", Estimates))
-        Assert.True(Data.AlleleFrequenciesEstimated(2, 3, 0) >= 0)
+        ' PopC is untyped at Ots4 (alleles 200, 204, 208, 212). Its PopC-like mixture fish carry
+        ' 208, which PopA rarely has, and PopA's carry 200.
+        Assert.True(Data.AlleleFrequenciesEstimated(2, 3, 2) > Data.AlleleFrequenciesEstimated(2, 3, 0))
+    End Sub
+
+    <Fact>
+    Public Sub MixtureProportions_TypedBaselineByConditionalGradientAsByEM()
+        Dim Data As CBaselineMixture = OpenBaseline("simbaseline.txt")
+        Assert.True(Data.OpenMixtureGENEPOP(DataPath("mixture.txt")))
+        Dim Estimates() As Double = MixtureAnalysis_EstimateMixtureProportions(Data)
+        Dim EM() As Double = Data.MixtureEstimates_EM("RM")
+        For j As Integer = 0 To Data.NPops - 1
+            Assert.Equal(EM(j), Estimates(j), 2)
+        Next
     End Sub
 
     <Fact>

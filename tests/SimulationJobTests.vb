@@ -48,8 +48,8 @@ Public Class SimulationJobTests
     <Fact>
     Public Sub HundredPercentMixture_EstimatedBackMostlyToItsOwnPopulation()
         Dim Data As CBaselineMixture = OpenBaseline("simbaseline.txt")
-        For Each strMethod As String In {"ANDERSON", "RV"}
-            Dim Estimate() As Double = Data.NewBaselineMixtureBootstrapped(strMethod, {0, 50, 0}, Data.SampleSizes, 0).MixtureEstimates_EM(If(strMethod = "RV", "RM", strMethod))
+        For Each strMethod As String In {"ANDERSON", "RV", "NONE"}
+            Dim Estimate() As Double = Data.NewBaselineMixtureBootstrapped(strMethod, {0, 50, 0}, Data.SampleSizes, 0).MixtureEstimates_EM(If(strMethod = "ANDERSON", strMethod, "RM"))
             Assert.True(Estimate(1) > 0.8, strMethod & ": " & String.Join(" ", Estimate))
         Next
     End Sub
@@ -112,6 +112,13 @@ Public Class SimulationJobTests
         Assert.Equal(30, Again.NMixture)
         Assert.Equal("PopB-1", Again.MixtureIDs(0))
         Assert.True(Again.MixtureEstimates_EM("RM")(1) > 0.8)
+        ' the RV key scores a fish by Hardy-Weinberg on the reduced-variance frequencies
+        Dim Expected As Double = 1
+        For k As Integer = 0 To Data.NLoci - 1
+            Dim a As Integer = Data.MixtureGenotypes(0, k, 0), b As Integer = Data.MixtureGenotypes(0, k, 1)
+            Expected *= If(a = b, 1, 2) * Data.AlleleFrequencies_ReducedVar(1, k, a) * Data.AlleleFrequencies_ReducedVar(1, k, b)
+        Next
+        Assert.Equal(1.0, Data.ProbabilityMultilocusGenotypesFromBaseline("RV")(0, 1) / Expected, 9)
     End Sub
 
     <Fact>
@@ -130,6 +137,13 @@ Public Class SimulationJobTests
         Dim Result As Boolean = True
         WithAnswers(Sub() Result = Control.ReadFISHERYFile(Path.Combine(strFolder, "fishery.txt")), Press("OK"))
         Assert.False(Result)
+        File.WriteAllText(Path.Combine(strFolder, "fishery.txt"), "No number" & vbLf & "PopA" & vbTab & "0.5" & vbLf & "PopB" & vbTab & "half" & vbLf & "PopC" & vbTab & "0.5" & vbLf)
+        WithAnswers(Sub() Result = Control.ReadFISHERYFile(Path.Combine(strFolder, "fishery.txt")), Press("OK"))
+        Assert.False(Result)
+        ' tenths whose floating-point sum falls just below 1
+        File.WriteAllText(Path.Combine(strFolder, "fishery.txt"), "Tenths" & vbLf & "PopA" & vbTab & "0.7" & vbLf & "PopB" & vbTab & "0.2" & vbLf & "PopC" & vbTab & "0.1" & vbLf)
+        WithAnswers(Sub() Result = Control.ReadFISHERYFile(Path.Combine(strFolder, "fishery.txt")))
+        Assert.True(Result)
     End Sub
 
 End Class
