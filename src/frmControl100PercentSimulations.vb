@@ -67,7 +67,7 @@ Public Class frmControl100PercentSimulations
             ' CInt throws on non-numeric text, which the Catch reports. It rounds fractions, so
             ' "2.5" becomes 2 and "3.5" becomes 4.
             Control.NMixture = CInt(Me.txtNMixture.Text)
-            If Control.NMixture = 0 Then
+            If Control.NMixture < 1 Then
                 result = MessageBox.Show("Please indicate how many individuals you want to sample from the FISHERY.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
                 ' Cancel closes the form with blnOK still False, so the caller treats the dialog
                 ' as abandoned.

@@ -41,7 +41,7 @@ Public Class frmControlAssignment
             ' CInt throws on text that is not numeric, which sends control to the Catch below.
             ' Choosing Cancel at either prompt closes the form with blnOK still False.
             Control.NMixture = CInt(txtNMixture.Text)
-            If Control.NMixture = 0 Then
+            If Control.NMixture < 1 Then
                 result = MessageBox.Show("Please indicate how many individuals you want to sample from the FISHERY.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
                 If result = MsgBoxResult.Cancel Then
                     Me.Close()
@@ -206,8 +206,11 @@ Public Class frmControlAssignment
         di = System.IO.Directory.GetParent(ControlOpenFileDialog_Fishery.FileName)
         lblMixtureProportionsFolder.Text = di.Name
 
-        'read the FISHERY file here
-        If Control.ReadFISHERYFile(ControlOpenFileDialog_Fishery.FileName) = False Then Exit Sub
+        'read the FISHERY file here; a file that can't be read is not kept as the choice
+        If Control.ReadFISHERYFile(ControlOpenFileDialog_Fishery.FileName) = False Then
+            ControlOpenFileDialog_Fishery.FileName = ""
+            Exit Sub
+        End If
 
         If ControlOpenFileDialog_Fishery.FileName <> "" Then
             ' This assumes FisheryProportionsControl holds one value per baseline population, in

@@ -51,7 +51,7 @@ Public Class frmControlRealisticFisherySimulations
             ' CInt rounds rather than truncates. Blank or non-numeric text throws into the Catch
             ' below.
             Control.NMixture = CInt(txtNMixture.Text)
-            If Control.NMixture = 0 Then
+            If Control.NMixture < 1 Then
                 response = MessageBox.Show("Please indicate how many individuals you want to sample from the FISHERY.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
                 ' Cancel closes the form with blnOK still False. OK leaves it open so the value
                 ' can be corrected.
@@ -212,8 +212,11 @@ Public Class frmControlRealisticFisherySimulations
         dInfo = System.IO.Directory.GetParent(ControlOpenFileDialog_Fishery.FileName)
         lblMixtureProportionsFolder.Text = dInfo.Name
         ' The labels already show the new file even when reading fails, and the list below keeps
-        ' its earlier content.
-        If Control.ReadFISHERYFile(ControlOpenFileDialog_Fishery.FileName) = False Then Exit Sub
+        ' its earlier content. The file is not kept as the choice, so OK asks for another.
+        If Control.ReadFISHERYFile(ControlOpenFileDialog_Fishery.FileName) = False Then
+            ControlOpenFileDialog_Fishery.FileName = ""
+            Exit Sub
+        End If
 
         'Fill in sample proportions
         If ControlOpenFileDialog_Fishery.FileName <> "" Then

@@ -69,6 +69,12 @@ Public Class frmControlWizard_WhichLoci
             ' Advancing the selection lets repeated clicks add consecutive loci.
             lstLociBaseline.SelectedIndex = TempIDX + 1
         End If
+        ' A locus already chosen is refused, so LociToUse never needs more slots than there are
+        ' loci, even after All.
+        If Array.IndexOf(LociToUse, TempIDX, 0, NLoci) <> -1 Then
+            Beep()
+            Exit Sub
+        End If
         NLoci = NLoci + 1
         'Add the new locus to LociToUse
         LociToUse(NLoci - 1) = TempIDX

@@ -932,8 +932,15 @@ Public Class frmONCORMain
         Dim Stratum_GroupsProportions() As Double
         If mData.NGroups > 0 Then Stratum_GroupsProportions = mData.SumOverGroups(stockProportions)
         For iSim = 1 To nNumSimulations
-            Dim bsData As CBaselineMixture = mData.NewBaselineMixtureBootstrapped("RM", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture)
-            mixtureEstimate = bsData.MixtureEstimates_EM("RM")
+            ' As in the summary version, the bootstrap and EM tags follow SampleSizesSameAsBaseline.
+            Dim bsData As CBaselineMixture
+            If control.SampleSizesSameAsBaseline = True Then
+                bsData = mData.NewBaselineMixtureBootstrapped("ANDERSON", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture)
+                mixtureEstimate = bsData.MixtureEstimates_EM("ANDERSON")
+            Else
+                bsData = mData.NewBaselineMixtureBootstrapped("RV", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture)
+                mixtureEstimate = bsData.MixtureEstimates_EM("RM")
+            End If
             Dim data As String = ""
             For i = 0 To mData.NPops - 1
                 data = data & mData.PopIDs(i) & vbTab & stockProportions(i) & vbTab & Format(mixtureEstimate(i), "0.00000000") & vbCrLf
@@ -1572,6 +1579,7 @@ Public Class frmONCORMain
         ' The file name is asked for after the summary is built. The screen text names the file
         ' before anything is written to it.
         Dim strSaveAs As String = FileProcedures.Files_GetFileNameToSaveAs("Text file | .txt", "Save RESULTS as...")
+        If strSaveAs = "" Then Exit Sub
         rtbOutput.Text = sb.ToString & vbCrLf & vbCrLf & "<The raw data for this analysis has been written to " & strSaveAs & " >"
         tabOutput.Show()
         tabsData.SelectedTab = tabOutput
@@ -1891,6 +1899,7 @@ Public Class frmONCORMain
             .AddExtension = True
             .ShowDialog()
         End With
+        If dialogFileToSaveAs.FileName = "" Then Exit Sub
         Me.Update()
         ' NMixture is read again after asking, and 0 still means no size was given and stops the
         ' run.

@@ -86,11 +86,20 @@ Public Class DialogTests
         Wizard.cmdAdd.PerformClick()
         Wizard.cmdAdd.PerformClick() 'the selection moved on to Ots3
         Wizard.cmdAdd.PerformClick()
+        Wizard.cmdAdd.PerformClick() 'the selection stays on the last locus, already chosen: refused
         Wizard.lstLociToUse.SelectedIndex = 1
         Wizard.cmdRemove.PerformClick()
         Wizard.cmdOK.PerformClick()
         Assert.True(Wizard.blnOK)
         Assert.Equal({1, 3}, Wizard.LociToUse)
+
+        Dim All As New frmControlWizard_WhichLoci With {.Data = OpenBaseline("baseline.txt")}
+        All.Show()
+        All.cmdAllLoci.PerformClick()
+        All.lstLociBaseline.SelectedIndex = 0
+        All.cmdAdd.PerformClick() 'already chosen: refused
+        All.cmdOK.PerformClick()
+        Assert.Equal({0, 1, 2, 3}, All.LociToUse)
     End Sub
 
     <Fact>

@@ -77,6 +77,56 @@ Public Class SimulationJobTests
     End Sub
 
     <Fact>
+    Public Sub RealisticFisheryRaw_BootstrapFollowsTheSampleSizesFile()
+        Dim strFolder As String = TempFolder("simbaseline.txt", "groups.txt")
+        File.WriteAllText(Path.Combine(strFolder, "pureA.txt"), "All PopA" & vbLf & "PopA" & vbTab & "50" & vbLf & "PopB" & vbTab & "0" & vbLf & "PopC" & vbTab & "0" & vbLf)
+        File.WriteAllText(Path.Combine(strFolder, "sizes.txt"), "Sizes" & vbLf & "PopA" & vbTab & "1000" & vbLf & "PopB" & vbTab & "SAME" & vbLf & "PopC" & vbTab & "SAME" & vbLf)
+        Dim Main As frmONCORMain = MainWindowWith(strFolder)
+        WithAnswers(Sub() Main.ControlFileSimulationsToolStripMenuItem.PerformClick(),
+                    Fill(Of frmControlRealisticFisherySimulations)(
+                        Sub(f)
+                            f.ControlOpenFileDialog_Fishery.FileName = Path.Combine(strFolder, "pureA.txt")
+                            Assert.True(f.Control.ReadFISHERYFile(f.ControlOpenFileDialog_Fishery.FileName))
+                            f.txtNMixture.Text = CStr(f.Control.NMixture)
+                            f.radOpenSampleSizeFile.Checked = True
+                            f.ControlOpenFileDialog.FileName = Path.Combine(strFolder, "sizes.txt")
+                            f.radRawData.Checked = True
+                            f.txtNSimulations.Text = "2"
+                            f.txtOutputFile.Text = "raw.txt"
+                            f.cmdOK.PerformClick()
+                        End Sub),
+                    Press("OK"))
+        ' the baseline is resampled with PopA's 2000 gene copies, so the pure PopA mixture is found
+        Dim Rows = File.ReadAllLines(Path.Combine(strFolder, "raw.txt")).Where(Function(s) s.StartsWith("PopA" & vbTab)).ToArray()
+        Assert.Equal(2, Rows.Length)
+        Assert.All(Rows, Sub(s) Assert.True(CDbl(s.Split(vbTab(0))(2)) > 0.9, s))
+    End Sub
+
+    <Fact>
+    Public Sub AssignmentSimulation_FisheryFileThatFailsToReadIsNotKept()
+        Dim strFolder As String = TempFolder("simbaseline.txt", "groups.txt")
+        File.WriteAllText(Path.Combine(strFolder, "bad.txt"), "Bad fishery" & vbLf & "PopA" & vbTab & "0.5" & vbLf & "PopQ" & vbTab & "0.5" & vbLf & "PopC" & vbTab & "0" & vbLf)
+        Dim Main As frmONCORMain = MainWindowWith(strFolder)
+        WithAnswers(Sub() Main.AssignmentTestSimulation.PerformClick(),
+                    Fill(Of frmControlAssignment)(
+                        Sub(f)
+                            f.ControlOpenFileDialog_Fishery.FileName = Path.Combine(strFolder, "bad.txt")
+                            f.BeginInvoke(New Action(AddressOf f.cmdSelectMixtureProportionsFile.PerformClick))
+                        End Sub),
+                    Press("Open"), Press("OK"),
+                    Fill(Of frmControlAssignment)(
+                        Sub(f)
+                            f.txtNMixture.Text = "50"
+                            f.txtNSimulations.Text = "2"
+                            f.txtOutputFile.Text = "assign"
+                            f.BeginInvoke(New Action(AddressOf f.cmdOK.PerformClick))
+                        End Sub),
+                    Press("OK"),
+                    Fill(Of frmControlAssignment)(Sub(f) f.cmdCancel.PerformClick()))
+        Assert.False(File.Exists(Path.Combine(strFolder, "assign.txt")))
+    End Sub
+
+    <Fact>
     Public Sub AssignmentSimulation_PercentCorrectPerPopulationAndGroup()
         Dim strFolder As String = TempFolder("simbaseline.txt", "groups.txt", "fishery.txt")
         Dim Main As frmONCORMain = MainWindowWith(strFolder)

@@ -60,11 +60,11 @@ Public Class TestSupport
     End Sub
 
     ''' <summary>
-    ''' Presses the button of a message box.
+    ''' Presses the button of a message box, or of a file dialog ("Open" takes its preset FileName).
     ''' </summary>
     Public Shared Function Press(ByVal strButton As String) As Func(Of Form, Boolean)
         Return Function(f As Form)
-                   If Not f.GetType().Name.Contains("MessageBox") Then Return False
+                   If Not f.GetType().Name.Contains("MessageBox") AndAlso f.GetType().Name <> "DialogForm" Then Return False
                    Return PressButton(f, strButton)
                End Function
     End Function
