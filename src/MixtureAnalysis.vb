@@ -23,7 +23,6 @@ Module MixtureAnalysis
 
     Function MixturesAnalysis_GEMProportions(ByVal BaselineAndMixture As CBaselineMixture) As Double()
         Dim k, m, Iteration As Integer
-        Dim AlleleFrequenciesEstimated As Double(,,) = BaselineAndMixture.AlleleFrequenciesEstimated
         Dim a, b As Integer
         Dim Term As Double
         Dim G, LOOKGOOD As Double
@@ -32,7 +31,7 @@ Module MixtureAnalysis
         Dim individual, FreqChecker, Checker As Integer
         Dim ProbDis(), ProbMix() As Double
         Dim SumProbDis As Double
-        Dim NumberOfbaseline As Integer = BaselineAndMixture.NMixture  'Number of Individuals in the mixture
+        Dim NumberOfIndividuals As Integer = BaselineAndMixture.NMixture  'Number of Individuals in the mixture
         Dim NumberOfPopulations As Integer = BaselineAndMixture.NPops 'Number of Populations in the baseline
         Dim NumberOfLoci As Integer = BaselineAndMixture.NLoci
         Dim NumberOfAlleles() As Integer = BaselineAndMixture.NAlleles
@@ -43,7 +42,6 @@ Module MixtureAnalysis
         ReDim ProbDis(NumberOfPopulations - 1)
         ReDim ProbMix(NumberOfPopulations - 1)
         Dim DataMissing(,) As Boolean = BaselineAndMixture.DataMissing
-        Dim beta As Double
         Dim ProbD(,) As Double
         Dim ProbGenotypes(,) As Double
         For pop = 0 To NumberOfPopulations - 1
@@ -82,7 +80,7 @@ Module MixtureAnalysis
             G = 0
             For pop = 0 To NumberOfPopulations - 1
                 LOOKGOOD = 0
-                For individual = 0 To NumberOfbaseline - 1
+                For individual = 0 To NumberOfIndividuals - 1
                     Term = 0
                     For m = 0 To NumberOfPopulations - 1
                         Term = Term + ProbDis(m) * ProbD(individual, m)
@@ -102,23 +100,23 @@ Module MixtureAnalysis
             ' below N and this score is at most 100. It exceeds 99 only when G < N + ln(100/99),
             ' about N + 0.01005. With N = 200, every population's sum must fall below about
             ' 200.01.
-            LOOKGOOD = Math.Exp(NumberOfbaseline - G) * 100
+            LOOKGOOD = Math.Exp(NumberOfIndividuals - G) * 100
             If LOOKGOOD > 99 Then
                 Exit Do
             End If
             For pop = 0 To NumberOfPopulations - 1
                 ProbMix(pop) = 0
-                For individual = 0 To NumberOfbaseline - 1
+                For individual = 0 To NumberOfIndividuals - 1
                     ProbMix(pop) = ProbMix(pop) + ProbGenotypes(individual, pop)
                 Next individual
-                ProbMix(pop) = ProbMix(pop) / NumberOfbaseline
+                ProbMix(pop) = ProbMix(pop) / NumberOfIndividuals
             Next pop
             For pop = 0 To NumberOfPopulations - 1
                 For locus = 0 To NumberOfLoci - 1
                     If (DataMissing(pop, locus)) Then
                         For FreqChecker = 0 To NumberOfAlleles(locus) - 1
                             SumProbDis = 0
-                            For individual = 0 To NumberOfbaseline - 1
+                            For individual = 0 To NumberOfIndividuals - 1
                                 ' a and b index the frequency array directly, so they must lie in
                                 ' 0 to NAlleles(locus) - 1.
                                 a = BaselineAndMixture.MixtureGenotypes(individual, locus, 0)
@@ -163,7 +161,7 @@ SkipIN:
                             ' number of individuals from this population. With N = 100 and ProbMix
                             ' = 0.25 the expected allele count is divided by 25.
                             SumProbDis = SumProbDis / ProbMix(pop)
-                            SumProbDis = SumProbDis / NumberOfbaseline
+                            SumProbDis = SumProbDis / NumberOfIndividuals
                             MarginalProbGenotypes(FreqChecker) = SumProbDis
                         Next FreqChecker
                         ' Written back only after every allele of the locus is computed, so no
@@ -211,9 +209,8 @@ SkipIN:
         Dim s_vector() As Double
         Dim PreviousLambda As Integer
         Dim P_vector(NumberOfStocks - 1) As Double
-        Dim b As Integer
         Dim s_vector_temp() As Double
-        Dim epsilon As Double
+        Dim beta As Double
         Dim new_g_function_eval() As Double
         ReDim s_vector(NumberOfStocks - 1)
         Dim sum_s_vector As Double
@@ -284,12 +281,12 @@ Step5:
         Next n
         ' Ratio of squared gradient norms, new over old. It sets how much of the previous
         ' direction is kept.
-        epsilon = sum_new_g / sum_s_vector  'this is the beta value in Jorde and Ryman (2007)
+        beta = sum_new_g / sum_s_vector  'the beta value in Jorde and Ryman (2007)
         For n = 0 To NumberOfStocks - 1
             'this calculates the conjugate direction
             'taking into account that lambda_opt has already been chosen to find the
             'largest step
-            s_vector(n) = new_g_function_eval(n) + epsilon * s_vector(n)
+            s_vector(n) = new_g_function_eval(n) + beta * s_vector(n)
             'equation (22) in Jorde and Ryman (2007)
         Next n
         ' Keeps the new squared norm and gradient as the old ones for the next pass.
@@ -376,20 +373,20 @@ last1:
         'MixturesAnalysis_CG_gpa_function finds the evaluation GPA of the function
         Dim pop As Integer
         Dim individual As Integer
-        Dim SUMpopUlation As Double
+        Dim expectation As Double
         Dim GPAmax As Double
         Dim expectationK As Double
         Dim totalind As Integer  'loop variables
         For pop = 0 To NStocks - 1
             expectationK = 0
             For individual = 0 To NInds - 1
-                SUMpopUlation = 0
+                expectation = 0
                 For totalind = 0 To NStocks - 1  'sum over all populations
                     'calculate the expectation of population pop to each individual individual...
-                    SUMpopUlation = SUMpopUlation + P(totalind) * ProbGenotypes(individual, totalind)
+                    expectation = expectation + P(totalind) * ProbGenotypes(individual, totalind)
                 Next totalind
-                If SUMpopUlation > 0 Then
-                    expectationK = expectationK + ProbGenotypes(individual, pop) / SUMpopUlation
+                If expectation > 0 Then
+                    expectationK = expectationK + ProbGenotypes(individual, pop) / expectation
                 End If
             Next individual
             If expectationK > GPAmax Then
@@ -421,12 +418,10 @@ last1:
         On Error GoTo Abort
         Dim Step1, Step2, Step3, Step4, Step5 As Double
         Dim Step6sup As Double
-        Dim Step6, Step9 As Double
+        Dim Step6 As Double
         Dim found, s As Double
-        Dim LambdaIndex, pop As Integer
-        Dim epsilon_vector(NStocks - 1), epsilon_vector_temp(NStocks - 1) As Double
-        Dim gamma_vector(NStocks - 1) As Double
-        Dim ps_exponent As Double
+        Dim pop As Integer
+        Dim epsilon_vector(NStocks - 1) As Double
         Dim norm_squared_gamma_vector As Double
         Dim point_to_evaluate(NStocks - 1) As Double
         Dim vector_to_evaluate(NStocks - 1) As Double
@@ -442,7 +437,6 @@ last1:
         Step2 = MixturesAnalysis_CG_b1_function(NInds, NStocks, vector_to_evaluate1, vector_to_evaluate2, Step6sup, P, delta, ProbGenotypes)
         Step3 = MixturesAnalysis_CG_b2_function(NInds, NStocks, vector_to_evaluate1, vector_to_evaluate2, Step6sup, P, delta, ProbGenotypes)
         Step4 = -(Step2 / Step3)
-        ps_exponent = 0
         norm_squared_gamma_vector = 0
         'change exponent when performing calculations
         For pop = 0 To NStocks - 1
@@ -458,7 +452,6 @@ last1:
         Step5 = MixturesAnalysis_Support(NInds, NStocks, vector_to_evaluate, ProbGenotypes)
         If (Step5 > Step1) Then
             'if Step5 index is better than Step1 index....
-            LambdaIndex = 2
             MixturesAnalysis_CG_lambda_opt = Step4
             'return, a stepsize has been found that provides larger change to
             Exit Function
@@ -489,8 +482,7 @@ last1:
             If found > 0 And s > 0 And found < s Then
                 Step4 = found
             End If
-            ps_exponent = 0
-            norm_squared_gamma_vector = 0
+                norm_squared_gamma_vector = 0
             For pop = 0 To NStocks - 1
                 epsilon_vector(pop) = System.Math.Sqrt(P(pop))
                 point_to_evaluate(pop) = epsilon_vector(pop) + Step4 * delta(pop)
@@ -504,7 +496,6 @@ last1:
             Step5 = MixturesAnalysis_Support(NInds, NStocks, vector_to_evaluate, ProbGenotypes)
             If (Step5 > Step1) Then
                 'if the parabola index (Step5) is better than Step1 index (a point on P line)
-                LambdaIndex = 3
                 MixturesAnalysis_CG_lambda_opt = Step4
                 'satisfies the step 6 condition)
                 Exit Function
@@ -534,10 +525,10 @@ Abort:
         'MixturesAnalysis_CG_s_tilde is the search direction vector. It has the same index on all parabolas (functions of lambda). 
         'MixturesAnalysis_CG_s_tilde = [ derivative of B_not_function wrt (P) ] / [ derivative of B_not_function wrt (P) (Norm 2) ]
         'where B_not_function is B_not_function = Summation (Log(Summation over j of P(j) * A(i,j)))
-        Dim tempDOT, expectation As Double
-        Dim totalindOUTER, individual As Integer
-        Dim pop, totalindinner As Integer
-        Dim s_tildeSumation(NStocks - 1), returntemp_array() As Double
+        Dim expectation As Double
+        Dim individual As Integer
+        Dim totalindinner As Integer
+        Dim s_tildeSumation(NStocks - 1) As Double
         Dim Population As Integer
         For Population = 0 To NStocks - 1  'n2 loops over all populations
             For individual = 0 To NInds - 1
@@ -570,7 +561,7 @@ Abort:
     Private Function MixturesAnalysis_CG_b1_function(ByVal NInds As Integer, ByVal NStocks As Integer, ByRef w() As Double, ByRef v() As Double, ByRef t As Double, ByRef P() As Double, ByRef delta() As Double, ByRef ProbGenotype(,) As Double) As Double
         'following usage of variables in MAJIC 97% discriminative power paper
         'page 471 in Ryman and Jorde 2002.
-        Dim returnvalue, returnvalueA, returnvalueB As Double
+        Dim returnvalueA, returnvalueB As Double
         Dim individual As Integer
         On Error GoTo Abort
         returnvalueA = 0
@@ -621,7 +612,7 @@ Abort:
     Private Function MixturesAnalysis_CG_b2_function(ByVal NInds As Integer, ByVal NStocks As Integer, ByRef w() As Double, ByRef v() As Double, ByRef t As Double, ByRef P() As Double, ByRef delta() As Double, ByRef ProbGenotypes(,) As Double) As Double
         'Step3_4 is found for the initial optimum point (with a preliminary stepsize). 
         'See section 3.7 in Numerical Analysis, Conjugate Direction Methods, by David Kahaner.
-        Dim Step1A, step3A, Error2, norm1, errorfinal, normfinal, returnvalue As Double
+        Dim Step1A, norm1, errorfinal, returnvalue As Double
         Dim individual, pop As Integer
         For individual = 0 To NInds - 1
             norm1 = 0
@@ -650,13 +641,12 @@ Abort:
         'Step6 is the third derivative on a line g(optimum_pt, p_vector - (optimum_pt)).
         'It is derived in the notes Feb 1, 2000 MB146
         Dim c As Double
-        Dim STEP6A, norm1, errorfinal, normfinal, returnvalue As Double
+        Dim STEP6A, norm1, errorfinal As Double
         Dim individual, pop As Integer
         On Error GoTo Abort
         For pop = 0 To NStocks - 1
             norm1 = norm1 + (delta(pop)) ^ 2
         Next pop
-        normfinal = 0
         errorfinal = 0
         For individual = 0 To NInds - 1
             c = 0
@@ -679,14 +669,13 @@ Abort:
         'Step7 is the fourth derivative on a line g(optimum_pt, p_vector - (optimum_pt)).
         'It is derived in the notes Feb 1, 2000 MB146
         On Error GoTo Abort
-        Dim Step7A, norm1, term1A, term2A, errorfinal, normfinal, returnvalue As Double
+        Dim Step7A, norm1, term1A, term2A, errorfinal As Double
         Dim individual, pop As Integer
         For pop = 0 To NStocks - 1
             norm1 = norm1 + delta(pop) ^ 2
         Next pop
         Dim c As Double
         errorfinal = 0
-        normfinal = 0
         term1A = 0
         term2A = 0
         For individual = 0 To NInds - 1
@@ -728,7 +717,7 @@ Abort:
         'MixturesAnalysis_Support is B_not_function( based on ps_exponent notes
         On Error GoTo Abort
         Dim individual As Integer
-        Dim tempDOT, expectation As Double
+        Dim expectation As Double
         Dim pop As Integer
         For individual = 0 To NInds - 1
             'population loops over all populations.
