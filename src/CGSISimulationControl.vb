@@ -76,10 +76,10 @@ Public Class CGSISimulationControl
     End Function
 
     ''' <summary>
-    ''' 32. RUNS THE REALISTIC FISHERY SIMULATION.
+    ''' RUNS THE REALISTIC FISHERY SIMULATION.
     ''' </summary>
     Public Function PrepareForRealisticFisherySimulation() As Boolean
-        'A. GET SAMPLE SIZE DATA AND ASSIGN TO FISHERY STRUCTURE
+        'GET SAMPLE SIZE DATA AND ASSIGN TO FISHERY STRUCTURE
         Dim frmControlDialog As New frmControlRealisticFisherySimulations(Me)
         frmControlDialog.ShowDialog()
         ' This repaints the main form after the modal dialog closes.
@@ -120,10 +120,10 @@ Public Class CGSISimulationControl
     End Function
 
     ''' <summary>
-    ''' 22. RUNS THE ASSIGNMENT TEST SIMULATION.
+    ''' RUNS THE ASSIGNMENT TEST SIMULATION.
     ''' </summary>
     Public Function PrepareForAssignmentTestSimulation() As Boolean
-        'A. GET SAMPLE SIZE DATA AND ASSIGN TO FISHERY STRUCTURE
+        'GET SAMPLE SIZE DATA AND ASSIGN TO FISHERY STRUCTURE
         Dim frmControlDialog As New frmControlAssignment(Me)
         frmControlDialog.ShowDialog()
         frmONCORMain.Refresh()
@@ -259,7 +259,7 @@ Public Class CGSISimulationControl
     End Property
 
     ''' <summary>
-    ''' 6. RETURNS THE NUMBER OF LOCI IN THE ACTIVE SET. 
+    ''' RETURNS THE NUMBER OF LOCI IN THE ACTIVE SET.
     ''' </summary>
     Public ReadOnly Property NLoci() As Integer
         Get
@@ -274,7 +274,7 @@ Public Class CGSISimulationControl
     End Property
 
     ''' <summary>
-    ''' 20. READ THE FISHERY MIXTURE COMPOSITION FROM A FISHERY FILE
+    ''' READ THE FISHERY MIXTURE COMPOSITION FROM A FISHERY FILE
     ''' </summary>
     Public Function ReadFISHERYFile(ByVal strPath As String) As Boolean
 
