@@ -304,7 +304,6 @@ Public Class CBaselineMixture
         Dim a As Integer, b As Integer, i As Integer, j As Integer, MaxLengthMixtureID As Integer
         Dim strAllele1 As String, strAllele2 As String
         Dim strIndID As String
-        Dim mAlleleCounts(,) As Integer = AlleleCountsGlobal
         Dim sb1 As New Text.StringBuilder
 
         If Me.MixtureGenotypes Is Nothing Then Err.Raise(9999) ' don't export anything unless the mixture object has been created
@@ -364,7 +363,7 @@ Public Class CBaselineMixture
         For j = 0 To Me.NPops - 1
             ' Start from equal shares, e.g. 0.25 each for four populations. Every share must start
             ' above 0, because the update multiplies by m(j) and a share of 0 stays 0.
-            m(j) = 1 / CDbl(Me.NPops)
+            m(j) = 1 / Me.NPops
         Next j
 
         'we need to calculate the probabilities of the multilocus genotypes given each of j pops
@@ -672,7 +671,7 @@ Public Class CBaselineMixture
             For k = 0 To mmNLoci - 1
                 For i = 0 To mmNa - 1
                     ' Frequency is count / (2 * mmNInds), so 27 copies out of 100 gives 0.27.
-                    NewBaseline_NoStructureEquiFrequentAlleles.mAlleleFrequencies(j, k, i) = NewBaseline_NoStructureEquiFrequentAlleles.mAlleleCounts(j, k, i) / CDbl(2 * mmNInds)
+                    NewBaseline_NoStructureEquiFrequentAlleles.mAlleleFrequencies(j, k, i) = NewBaseline_NoStructureEquiFrequentAlleles.mAlleleCounts(j, k, i) / (2 * mmNInds)
                 Next i
             Next k
         Next j
@@ -711,7 +710,7 @@ Public Class CBaselineMixture
         Dim MixtureProportionsSample() As Double
         Dim a As Integer
         Dim dblP2 As Double
-        Dim BootstrappedALLELECOUNTSmixt() As Integer
+        Dim IndMixtureCounts() As Integer
         Dim dblSum As Double
         Dim OriginPops() As Integer
         Dim NAllelesAtLocus As Integer
@@ -922,17 +921,17 @@ Public Class CBaselineMixture
         'now give random genotypes to all the mixture file fish
         ReDim MixtureGenotypes(NMixtureBoot - 1, Me.NLoci - 1, 1)
 
-        ReDim BootstrappedALLELECOUNTSmixt(Me.NPops - 1)
+        ReDim IndMixtureCounts(Me.NPops - 1)
 
         ReDim MixtureIDs(NMixtureBoot - 1)
 
         For l = 0 To NMixtureBoot - 1
             g = OriginPops(l)
-            BootstrappedALLELECOUNTSmixt(g) = BootstrappedALLELECOUNTSmixt(g) + 1
+            IndMixtureCounts(g) = IndMixtureCounts(g) + 1
 
             ' IDs are the population ID followed by "-" and a running number within that
             ' population, so the third fish from a population ends in "-3".
-            MixtureIDs(l) = Me.PopIDs(g) & "-" & CStr(BootstrappedALLELECOUNTSmixt(g))
+            MixtureIDs(l) = Me.PopIDs(g) & "-" & CStr(IndMixtureCounts(g))
 
             For k = 0 To Me.NLoci - 1
 
@@ -1121,16 +1120,16 @@ Public Class CBaselineMixture
 
         Dim tempRand As Double
         Dim dblSum As Double
-        Dim lngSumProportions As Double
+        Dim dblSumProportions As Double
         Dim IndMixtureCounts(-1) As Integer
 
         ReDim MixtureProportionsParametric(Me.NPops - 1)
 
-        lngSumProportions = kalinowski_library.ArrayProcedures.Arrays_Sum(MixtureProportionsControl)
+        dblSumProportions = kalinowski_library.ArrayProcedures.Arrays_Sum(MixtureProportionsControl)
 
         Me.NMixture = NMixtureControl
 
-        If lngSumProportions > 1 Then
+        If dblSumProportions > 1 Then
             'if the mixture proportions are actually the numbers of fish
             ' just convert them to proportions
             For i = 0 To Me.NPops - 1
@@ -1159,7 +1158,7 @@ Public Class CBaselineMixture
 
         ' The counts should add up to NMixtureControl, because IndOrigins holds exactly that many
         ' entries.
-        If lngSumProportions > 1.0001 Then
+        If dblSumProportions > 1.0001 Then
             'in this case just put the proportions in a list of origins and define i equal to the number of 
             'mixture genotypes in the simulated sample
             i = 0
@@ -1292,16 +1291,16 @@ Public Class CBaselineMixture
         'JUST RANDOMLY RESAMPLES THE BASELINE AND THE MIXTURE
         Dim i As Integer, i2 As Integer, j As Integer, k As Integer, k2 As Integer, l As Integer
         Dim lngSampleSize As Integer
-        Dim BootstrappedALLELECOUNTSbase(,,) As Integer
+        Dim BootstrappedAlleleCountsBaseline(,,) As Integer
         Dim lngC1 As Integer, lngC2 As Integer
         Dim tempRand1 As Double, dblSum1 As Double
-        Dim AlleleFreqsBoot(,,) As Integer
+        Dim MixtureGenotypesBoot(,,) As Integer
         Dim dblSum2 As Double, lngNAlleles As Integer
 
 
 
         'create the baseline for baseline resampling
-        ReDim BootstrappedALLELECOUNTSbase(Me.NPops - 1, Me.NLoci - 1, MaxNAlleles - 1)
+        ReDim BootstrappedAlleleCountsBaseline(Me.NPops - 1, Me.NLoci - 1, MaxNAlleles - 1)
 
         For j = 0 To Me.NPops - 1 'loop over all pop in baseline mixture 
             For k = 0 To Me.NLoci - 1 'loop over all loci
@@ -1352,8 +1351,8 @@ Public Class CBaselineMixture
                         Next k2
                         'we now have two alleles chosen i and k2
                         'add the appropriate numbers to the count matrix  
-                        BootstrappedALLELECOUNTSbase(j, k, i) = BootstrappedALLELECOUNTSbase(j, k, i) + 1
-                        BootstrappedALLELECOUNTSbase(j, k, k2) = BootstrappedALLELECOUNTSbase(j, k, k2) + 1
+                        BootstrappedAlleleCountsBaseline(j, k, i) = BootstrappedAlleleCountsBaseline(j, k, i) + 1
+                        BootstrappedAlleleCountsBaseline(j, k, k2) = BootstrappedAlleleCountsBaseline(j, k, k2) + 1
 
                     Next l
 
@@ -1362,7 +1361,7 @@ Public Class CBaselineMixture
 
         'Create the mixture for baseline resampling
 
-        ReDim AlleleFreqsBoot(Me.NMixture - 1, Me.NLoci - 1, 1)
+        ReDim MixtureGenotypesBoot(Me.NMixture - 1, Me.NLoci - 1, 1)
         ' Each new fish copies the whole multilocus genotype of one randomly chosen original fish,
         ' which keeps the association between its loci. A given fish may be picked several times
         ' or not at all.
@@ -1371,8 +1370,8 @@ Public Class CBaselineMixture
             i2 = kalinowski_library.RandomNumbers.RandomInteger(0, NMixture - 1)
 
             For k = 0 To Me.NLoci - 1
-                AlleleFreqsBoot(j, k, 0) = Me.MixtureGenotypes(i2, k, 0)
-                AlleleFreqsBoot(j, k, 1) = Me.MixtureGenotypes(i2, k, 1)
+                MixtureGenotypesBoot(j, k, 0) = Me.MixtureGenotypes(i2, k, 0)
+                MixtureGenotypesBoot(j, k, 1) = Me.MixtureGenotypes(i2, k, 1)
             Next k
         Next j
 
@@ -1392,9 +1391,9 @@ Public Class CBaselineMixture
             .AlleleFrequenciesParametric = Me.AlleleFrequenciesParametric
             .strFisheryID = Me.strFisheryID
 
-            .mAlleleCounts = BootstrappedALLELECOUNTSbase
+            .mAlleleCounts = BootstrappedAlleleCountsBaseline
             .mSampleSizes = Me.mSampleSizes
-            .MixtureGenotypes = AlleleFreqsBoot
+            .MixtureGenotypes = MixtureGenotypesBoot
             .NMixture = Me.NMixture
             .MixtureProportionsParametric = Me.MixtureProportionsParametric
         End With
@@ -1415,7 +1414,6 @@ Public Class CBaselineMixture
         'This expects that the reporting units have been created already
 
 
-        Dim res(Me.NMixture - 1) As Integer
         ReDim OriginsPop(Me.NMixture - 1, Me.NPops - 1)
         ReDim OriginsPopProb(Me.NMixture - 1, Me.NPops - 1)
         ReDim OriginsRU(Me.NMixture - 1, Me.NGroups - 1)
@@ -1425,7 +1423,7 @@ Public Class CBaselineMixture
         Dim ProbMLGenotypes_Mixture(,) As Double
         Dim i As Integer, j As Integer, k As Integer, j3 As Integer
         Dim k2 As Integer
-        Dim j2 As Integer, spol As Double
+        Dim j2 As Integer
 
 
         'first estimate assignment probabilities
@@ -1466,7 +1464,6 @@ Public Class CBaselineMixture
             End If
 
             'then sort the probabilities and origin pops
-            spol = 0
             ' Exchange sort, NPops squared steps per fish. Population indices are swapped together
             ' with their probabilities so each pair stays matched.
             For j = 0 To Me.NPops - 1
@@ -1490,7 +1487,6 @@ Public Class CBaselineMixture
             'sort the RUs after determining the prob
             If Me.NGroups > 0 Then
                 ' Reporting units use the same exchange sort but keep the lower index on ties.
-                spol = 0
                 For k = 0 To Me.NGroups - 1
                     For k2 = k + 1 To Me.NGroups - 1
                         If OriginsRUProb(i, k2) > OriginsRUProb(i, k) Then
@@ -1542,7 +1538,6 @@ Public Class CBaselineMixture
         Dim ProbMLGenotypes_Baseline(,) As Double
         Dim ProbMLGenotypes_Mixture(,) As Double
         Dim i As Integer, j As Integer, k As Integer, j2 As Integer
-        Dim res(Me.NMixture - 1) As Integer
         ReDim PopProb(Me.NMixture - 1, Me.NPops - 1)
         ReDim RUProb(Me.NMixture - 1, Me.NGroups - 1)
 
@@ -1597,7 +1592,7 @@ Public Class CBaselineMixture
 
         Dim a As Integer, b As Integer, i As Integer, j As Integer, k As Integer, m As Integer
         Dim prob As Double
-        Dim SampleSize_Mixture As Integer
+        Dim lngSampleSize As Integer
         Dim NAll As Integer
         Dim lngC1 As Integer, lngC2 As Integer
         Dim GenotypeProb As Double
@@ -1620,7 +1615,7 @@ Public Class CBaselineMixture
                         If a = -1 OrElse b = -1 Then GoTo NextJ
                         lngC1 = Me.AlleleCounts(k, m, a)
                         lngC2 = Me.AlleleCounts(k, m, b)
-                        SampleSize_Mixture = Me.SampleSizes(k, m)
+                        lngSampleSize = Me.SampleSizes(k, m)
                         NAll = Me.NAlleles(m)
 
 
@@ -1633,14 +1628,14 @@ Public Class CBaselineMixture
                                 lngC1 = lngC1 - 1
                                 lngC2 = lngC2 - 1
                             End If
-                            SampleSize_Mixture = SampleSize_Mixture - 2
+                            lngSampleSize = lngSampleSize - 2
                         End If
                         If a = b Then
                             'if the genotype is a homozygous one
-                            GenotypeProb = (lngC1 + (1 / NAll) + 1) * (lngC1 + (1 / NAll)) / ((SampleSize_Mixture + 1) * (SampleSize_Mixture + 2))
+                            GenotypeProb = (lngC1 + (1 / NAll) + 1) * (lngC1 + (1 / NAll)) / ((lngSampleSize + 1) * (lngSampleSize + 2))
                         Else
                             'if the genotype is a heterozygote
-                            GenotypeProb = 2 * (lngC1 + (1 / NAll)) * (lngC2 + (1 / NAll)) / ((SampleSize_Mixture + 1) * (SampleSize_Mixture + 2))
+                            GenotypeProb = 2 * (lngC1 + (1 / NAll)) * (lngC2 + (1 / NAll)) / ((lngSampleSize + 1) * (lngSampleSize + 2))
                         End If
                         ' Log-likelihoods are summed instead of multiplying probabilities, which
                         ' keeps products over many loci from underflowing. The ranking of
@@ -1865,7 +1860,7 @@ NextJ:
         'in each group, GroupIndexOfPops to the index of the group of each population and PopsInGroups
         'to the indices of the populations in each group (filled with -1 where there is no population).
 
-        Dim intNum As Integer, strTemp As String, strIsoN As String
+        Dim intNum As Integer, strTemp As String, strPopID As String
         Dim i As Integer, j As Integer, k As Integer
         Dim NumGroups As Integer
         Dim MaxPopsInGroup As Integer
@@ -1886,14 +1881,14 @@ NextJ:
 
         For i = 0 To Me.NPops - 1
             strTemp = strData(i + 1)
-            Call kalinowski_library.Strings.Strings_GetNextString(strTemp, strIsoN, "TAB", "SPACE", "", "", "", "")
+            Call kalinowski_library.Strings.Strings_GetNextString(strTemp, strPopID, "TAB", "SPACE", "", "", "", "")
 
             strTemp2 = strTemp
 
-            j = Array.IndexOf(PopIDs, strIsoN)
+            j = Array.IndexOf(PopIDs, strPopID)
             If j = -1 Then
                 Windows.Forms.MessageBox.Show("There seems to be a population in the reporting group file that is not listed in the baseline file." & vbNewLine & vbNewLine & _
-                    "Please check '" & strIsoN & "' on line " & CStr(i + 2) & ".", "ONCOR", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                    "Please check '" & strPopID & "' on line " & CStr(i + 2) & ".", "ONCOR", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
                 Return False
             End If
 
