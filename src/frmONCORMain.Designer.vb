@@ -26,7 +26,7 @@ Partial Class frmONCORMain
         Me.FileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.OpenBaselineFileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.CloseBaselineToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.OpeNGroupsFileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.OpenGroupsFileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator3 = New System.Windows.Forms.ToolStripSeparator
         Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
@@ -79,7 +79,7 @@ Partial Class frmONCORMain
         '
         'FileToolStripMenuItem
         '
-        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OpenBaselineFileToolStripMenuItem, Me.CloseBaselineToolStripMenuItem, Me.OpeNGroupsFileToolStripMenuItem, Me.ToolStripSeparator3, Me.ExitToolStripMenuItem})
+        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OpenBaselineFileToolStripMenuItem, Me.CloseBaselineToolStripMenuItem, Me.OpenGroupsFileToolStripMenuItem, Me.ToolStripSeparator3, Me.ExitToolStripMenuItem})
         Me.FileToolStripMenuItem.Name = "FileToolStripMenuItem"
         Me.FileToolStripMenuItem.Size = New System.Drawing.Size(35, 20)
         Me.FileToolStripMenuItem.Text = "File"
@@ -97,11 +97,11 @@ Partial Class frmONCORMain
         Me.CloseBaselineToolStripMenuItem.Size = New System.Drawing.Size(198, 22)
         Me.CloseBaselineToolStripMenuItem.Text = "Close Baseline"
         '
-        'OpeNGroupsFileToolStripMenuItem
+        'OpenGroupsFileToolStripMenuItem
         '
-        Me.OpeNGroupsFileToolStripMenuItem.Name = "OpeNGroupsFileToolStripMenuItem"
-        Me.OpeNGroupsFileToolStripMenuItem.Size = New System.Drawing.Size(198, 22)
-        Me.OpeNGroupsFileToolStripMenuItem.Text = "Open Reporting Groups"
+        Me.OpenGroupsFileToolStripMenuItem.Name = "OpenGroupsFileToolStripMenuItem"
+        Me.OpenGroupsFileToolStripMenuItem.Size = New System.Drawing.Size(198, 22)
+        Me.OpenGroupsFileToolStripMenuItem.Text = "Open Reporting Groups"
         '
         'ToolStripSeparator3
         '
@@ -400,7 +400,7 @@ Partial Class frmONCORMain
     Friend WithEvents SimulationsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ControlFileSimulationsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents OpeNGroupsFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenGroupsFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CloseBaselineToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CopySelectedTextToClipboardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -131,7 +131,6 @@ Public Class frmONCORMain
                 ' and ends the run.
                 If i * mData.NPops + j + 1 <> nProgressIndex Then Err.Raise(9999)
                 If UsePop(j) = True Then '------------------------------------------------------- IF USE THIS POPULATION
-                    If i * mData.NPops + j + 1 <> nProgressIndex Then Err.Raise(9999)
                     Dim FisheryProportions(mData.NPops - 1) As Double
                     ' Only population j gets weight, so the simulated mixture of nMix fish is
                     ' drawn entirely from j.
@@ -145,28 +144,23 @@ Public Class frmONCORMain
                         bData = mData.NewBaselineMixtureBootstrapped("ANDERSON", FisheryProportions, control.SampleSizesControl, NO_ELEMENT)
                         mixtureEstimates = bData.MixtureEstimates_EM("ANDERSON")
                     End If
-                    If i * mData.NPops + j + 1 <> nProgressIndex Then Err.Raise(9999)
                     If control.SampleSizesSameAsBaseline = False Then
                         bData = mData.NewBaselineMixtureBootstrapped("RV", FisheryProportions, control.SampleSizesControl, NO_ELEMENT)
                         mixtureEstimates = bData.MixtureEstimates_EM("RM")
                     End If
-                    If i * mData.NPops + j + 1 <> nProgressIndex Then Err.Raise(9999)
                     ' GroupEstimates stays unset when there are no groups. Each later use of it
                     ' sits behind the same NGroups test.
                     If mData.NGroups > NO_ELEMENT Then GroupEstimates = bData.SumOverGroups(mixtureEstimates)
 
-                    Dim bModifyOutput As Boolean = False
                     For k = j To j 'k must equal j in the following line
-                        If i * mData.NPops + j + 1 <> nProgressIndex Then Err.Raise(9999)
                         If k <> j Then Err.Raise(9999)
                         ' Population rows start with the index j, and the check below reads that
                         ' field back from the written row.
-                        strOut = CInt(j) & vbTab
+                        strOut = j & vbTab
                         strOut = strOut & mData.PopIDs(j) & vbTab
                         strOut = strOut & mData.PopIDs(k) & vbTab
                         strOut = strOut & Format(mixtureEstimates(k), "0.00000000") & vbCrLf
-                        If i * mData.NPops + j + 1 <> nProgressIndex Then Err.Raise(9999)
-                        bModifyOutput = FileProcedures.Files_WriteToFile(strOutFile, strOut)
+                        FileProcedures.Files_WriteToFile(strOutFile, strOut)
 
                         'ensure that the first element written is the index j
                         Dim strTestK_PopKey As String = strOut
@@ -214,7 +208,6 @@ Public Class frmONCORMain
                         Next
                     End If
                 End If
-                If i * mData.NPops + j + 1 <> nProgressIndex Then Err.Raise(9999)
             Next
             ' The bar moves once per outer simulation and runs from 0 to nSimulations.
             pbarONCOR.Value = i
@@ -268,11 +261,9 @@ Public Class frmONCORMain
     ''' interval per population, and writes the whole table to strOutFile once, at the end.
     ''' </summary>
     Private Sub OneHundredPercentSimulations_OutputSummaryStatistics(ByRef control As CGSISimulationControl)
-        Dim sngUpperAsDouble, sngMeanAsDouble As Double
+        Dim sngLowerAsDouble, sngMeanAsDouble As Double
         Dim mixtureEstimate() As Double
 
-        Dim dtm_TimeNow As String = Now()
-        Dim frmSelectData As New frmSelectPops
         Dim usePop() As Boolean = control.UsePop
         Dim sb As New StringBuilder
         Dim strOutput As String
@@ -378,27 +369,27 @@ Public Class frmONCORMain
                 sngMeanAsDouble = MeanArithmetic(iMeans)
                 Dim sngStDevAsDouble As Double = System.Math.Sqrt(Variance(iMeans, True))
                 ' The interval is picked from the sorted draws, and the Double index is rounded to
-                ' an Integer. With 1000 simulations these are entries 25 and 974. sngUpperAsDouble
-                ' holds the 2.5% end and is printed first.
-                sngUpperAsDouble = iMeans(nCountResultsToOutput * 0.025)
-                Dim sngLowerAsDouble As Double = iMeans(nCountResultsToOutput * 0.975 - 1)
+                ' an Integer. With 1000 simulations these are entries 25 and 974. sngLowerAsDouble
+                ' holds the 2.5% end.
+                sngLowerAsDouble = iMeans(nCountResultsToOutput * 0.025)
+                Dim sngUpperAsDouble As Double = iMeans(nCountResultsToOutput * 0.975 - 1)
 
                 Dim sngMeanRUasDouble As Double
-                Dim sngUpperRUasDouble As Double
                 Dim sngLowerRUasDouble As Double
+                Dim sngUpperRUasDouble As Double
                 Dim sngStDevRUasDouble As Double
                 If mData.NGroups > 0 Then
                     Array.Sort(iMeansRU)
                     sngMeanRUasDouble = MeanArithmetic(iMeansRU)
                     sngStDevRUasDouble = System.Math.Sqrt(Variance(iMeansRU, True))
-                    sngUpperRUasDouble = (iMeansRU(nCountResultsToOutput * 0.025))
-                    sngLowerRUasDouble = (iMeansRU(nCountResultsToOutput * 0.975 - 1))
+                    sngLowerRUasDouble = (iMeansRU(nCountResultsToOutput * 0.025))
+                    sngUpperRUasDouble = (iMeansRU(nCountResultsToOutput * 0.975 - 1))
                 End If
 
                 strOutput = mData.PopIDs(j).PadRight(mData.MaxLengthPopRUID) & vbTab
                 strOutput = strOutput & Format(sngMeanAsDouble, "0.0000") & vbTab
                 strOutput = strOutput & Format(sngStDevAsDouble, "0.0000") & vbTab
-                strOutput = strOutput & "(" & Format(sngUpperAsDouble, "0.0000") & ", " & Format(sngLowerAsDouble, "0.0000") & ")"
+                strOutput = strOutput & "(" & Format(sngLowerAsDouble, "0.0000") & ", " & Format(sngUpperAsDouble, "0.0000") & ")"
                 If mData.NGroups = 0 Then
                     strOutput = strOutput & vbCrLf
                 End If
@@ -406,7 +397,7 @@ Public Class frmONCORMain
                     strOutput = strOutput & vbTab
                     strOutput = strOutput & Format(sngMeanRUasDouble, "0.0000") & vbTab
                     strOutput = strOutput & Format(sngStDevRUasDouble, "0.0000") & vbTab
-                    strOutput = strOutput & "(" & Format(sngUpperRUasDouble, "0.0000") & ", " & Format(sngLowerRUasDouble, "0.0000") & ")" & vbCrLf
+                    strOutput = strOutput & "(" & Format(sngLowerRUasDouble, "0.0000") & ", " & Format(sngUpperRUasDouble, "0.0000") & ")" & vbCrLf
                 End If
 
                 sb.Append(strOutput)
@@ -430,7 +421,7 @@ Public Class frmONCORMain
                 MessageBoxIcon.Information)
     End Sub
 
-    Private Sub OpenGroupsFileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpeNGroupsFileToolStripMenuItem.Click
+    Private Sub OpenGroupsFileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenGroupsFileToolStripMenuItem.Click
         If mData Is Nothing Then
             If OpenBaseline() = False Then Exit Sub
         End If
@@ -723,7 +714,7 @@ Public Class frmONCORMain
         lblStatus.Text = "Ready"
     End Sub
 
-    Private Sub OneHundredPrecentSimulationsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimulationsToolStripMenuItem.Click
+    Private Sub OneHundredPercentSimulationsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimulationsToolStripMenuItem.Click
         Dim control As New CGSISimulationControl(mData)
         If mData Is Nothing Then If OpenBaseline() = False Then Exit Sub
         control.Baseline = Me.mData
@@ -1049,9 +1040,9 @@ Public Class frmONCORMain
         Dim sampP1(), sampPb1(), sampG1() As Double
         Dim GroupsDR() As Double
         If nGroups > 0 Then GroupsDR = mData.SumOverGroups(dPropFishery)
-        Dim RUSampG2() As Double
+        Dim RUSampP1() As Double
         Dim RUSampG1() As Double
-        Dim RUSampP2() As Double
+        Dim RUSampPb1() As Double
         Dim bootBData As CBaselineMixture
         Dim dtTimeStart As Date = Now()
         For iSample = 1 To iNumSim
@@ -1072,11 +1063,11 @@ Public Class frmONCORMain
             Next
             If nGroups > 0 Then
                 RUSampG1 = mData.SumOverGroups(bootBData.MixtureProportionsSample)
-                RUSampG2 = mData.SumOverGroups(sampP1) : RUSampP2 = mData.SumOverGroups(sampPb1)
+                RUSampP1 = mData.SumOverGroups(sampP1) : RUSampPb1 = mData.SumOverGroups(sampPb1)
                 For j = 0 To nGroups - 1
                     dRURMSE(j) = dRURMSE(j) + (GroupsDR(j) - RUSampG1(j)) ^ 2
-                    dRURMSEb(j) = dRURMSEb(j) + (GroupsDR(j) - RUSampP2(j)) ^ 2
-                    dRURMSEp(j) = dRURMSEp(j) + (GroupsDR(j) - RUSampG2(j)) ^ 2
+                    dRURMSEb(j) = dRURMSEb(j) + (GroupsDR(j) - RUSampPb1(j)) ^ 2
+                    dRURMSEp(j) = dRURMSEp(j) + (GroupsDR(j) - RUSampP1(j)) ^ 2
                 Next
             End If
             pbarONCOR.Value = iSample
@@ -1664,31 +1655,31 @@ Public Class frmONCORMain
         Me.Update()
         Dim iOrderFrom, iMixtureOrder, k As Integer
         Dim mixtureEstimate() As Double = mData.MixtureEstimates_EM("RM")
-        Dim oFrom2(,), oFromP2(,) As Integer
-        Dim pFrom2(,), pFromP2(,) As Double
-        mData.OriginsEstimate_SortedProbs(oFrom2, pFrom2, oFromP2, pFromP2, mixtureEstimate, "RM")
+        Dim oFromP(,), oFromG(,) As Integer
+        Dim pFromP(,), pFromG(,) As Double
+        mData.OriginsEstimate_SortedProbs(oFromP, pFromP, oFromG, pFromG, mixtureEstimate, "RM")
         Dim pMixToP(,), pMixToG(,) As Double
         mData.OriginsEstimate_AllProbabilities(pMixToP, pMixToG, mixtureEstimate)
 
         Dim iOrderFromP(mData.NMixture - 1), iOrderFromG(mData.NMixture - 1) As Integer
         Dim iMixtureOrderP(mData.NMixture - 1) As Integer, iMixtureOrderG(mData.NMixture - 1) As Integer
         For iMixtureOrder = 0 To mData.NMixture - 1
-            ' Column 0 of oFrom2 and oFromP2 is printed as the best estimate for each fish.
+            ' Column 0 of oFromP and oFromG is printed as the best estimate for each fish.
             ' iMixtureOrderP and iMixtureOrderG start as 0, 1, 2, ..., so without sorting the rows
             ' follow the mixture file order.
-            iOrderFromP(iMixtureOrder) = oFrom2(iMixtureOrder, 0)
+            iOrderFromP(iMixtureOrder) = oFromP(iMixtureOrder, 0)
             iMixtureOrderP(iMixtureOrder) = iMixtureOrder
-            If mData.NGroups > 0 Then iOrderFromG(iMixtureOrder) = oFromP2(iMixtureOrder, 0)
+            If mData.NGroups > 0 Then iOrderFromG(iMixtureOrder) = oFromG(iMixtureOrder, 0)
             If mData.NGroups > 0 Then iMixtureOrderG(iMixtureOrder) = iMixtureOrder
         Next
 
-        Dim ansR As MsgBoxResult
+        Dim ansR As DialogResult
         ansR = MessageBox.Show("Do you want to sort the results according to the estimated population of origin?" & vbCrLf & vbCrLf & _
                                "If you click 'no' results will be presented in the same order as in the mixture data file." _
                                , "ONCOR - Assignment tests", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         ' Yes passes each order array, paired with its best-estimate array, to ParallelBubbleSort.
         ' The order arrays then decide which fish is printed in each row.
-        If ansR = MsgBoxResult.Yes Then
+        If ansR = DialogResult.Yes Then
             ParallelBubbleSort(iMixtureOrderP, iOrderFromP)
             If mData.NGroups > 0 Then ParallelBubbleSort(iMixtureOrderG, iOrderFromG)
         End If
@@ -1710,7 +1701,7 @@ Public Class frmONCORMain
         Next
 
         sbOutput.Append("ONCOR Output" & vbCrLf & _
-                  CStr(Now()) & vbCrLf)
+                  Now() & vbCrLf)
         sbOutput.AppendLine()
         sbOutput.Append("Baseline ID".PadRight(16) & mData.ID & vbCrLf)
         sbOutput.Append("Baseline file".PadRight(16) & mData.FileName & vbCrLf)
@@ -1721,7 +1712,7 @@ Public Class frmONCORMain
         sbOutput.AppendLine()
 
         sb.Append("ONCOR Output" & vbCrLf & _
-                  CStr(Now()) & vbCrLf)
+                  Now() & vbCrLf)
         sb.AppendLine()
         sb.Append("Baseline ID" & vbTab & mData.ID & vbCrLf)
         sb.Append("Baseline file" & vbTab & mData.FileName & vbCrLf)
@@ -1745,8 +1736,8 @@ Public Class frmONCORMain
             sb.Append(mData.MixtureIDs(iInd))
             Dim pSum As Double = 0
             For iOrderFrom = 0 To mData.NPops - 1
-                Dim iPopEstimate As Integer = oFrom2(iInd, iOrderFrom)
-                Dim pProb As Double = pFrom2(iInd, iOrderFrom)
+                Dim iPopEstimate As Integer = oFromP(iInd, iOrderFrom)
+                Dim pProb As Double = pFromP(iInd, iOrderFrom)
                 pSum = pSum + pProb
                 If iOrderFrom = 0 Then
                     sbOutput.Append(mData.PopIDs(iPopEstimate).PadRight(nLength) & vbTab & Format(pProb, "0.0000"))
@@ -1775,8 +1766,8 @@ Public Class frmONCORMain
                 sb.Append(mData.MixtureIDs(iInd))
                 Dim pSum As Double = 0
                 For iOrderFrom = 0 To mData.NGroups - 1
-                    Dim iGroupEstimate As Integer = oFromP2(iInd, iOrderFrom)
-                    Dim pProb As Double = pFromP2(iInd, iOrderFrom)
+                    Dim iGroupEstimate As Integer = oFromG(iInd, iOrderFrom)
+                    Dim pProb As Double = pFromG(iInd, iOrderFrom)
                     pSum = pSum + pProb
                     If iOrderFrom = 0 Then
                         sbOutput.Append(mData.GroupIDs(iGroupEstimate).PadRight(nLength) & vbTab & Format(pProb, "0.0000"))
@@ -1878,7 +1869,7 @@ Public Class frmONCORMain
         End If
         Dim simControl As New CGSISimulationControl(mData)
 
-        Dim MixtureCount As Integer
+        Dim iLocus As Integer
         Dim dialogFileToOpen As New OpenFileDialog
         Dim dialogFileToSaveAs As New SaveFileDialog
         Dim sb As New StringBuilder
@@ -1910,9 +1901,9 @@ Public Class frmONCORMain
         mData.SimulateMixtureForEmpiricalBaseline("RV", simControl.FisheryProportionsControl, simControl.NMixture)
 
         sb.Append("<Simulated mixture data from " & mData.FileName & ">" & vbCrLf)
-        For MixtureCount = 0 To mData.NLoci - 1
-            sb.Append(mData.LocusIDs(MixtureCount))
-            If MixtureCount < mData.NLoci - 1 Then sb.Append(", ") Else sb.AppendLine()
+        For iLocus = 0 To mData.NLoci - 1
+            sb.Append(mData.LocusIDs(iLocus))
+            If iLocus < mData.NLoci - 1 Then sb.Append(", ") Else sb.AppendLine()
         Next
         sb.Append("POP" & vbCrLf)
         sb.Append(mData.MixtureGenotypesGENEPOPToString)
