@@ -59,7 +59,7 @@ Public Class frmControl100PercentSimulations
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
-        Dim result As MsgBoxResult
+        Dim result As DialogResult
         Dim myDirectory As System.IO.DirectoryInfo
 
         'Check that the number of fishery fish is a valid number
@@ -71,14 +71,14 @@ Public Class frmControl100PercentSimulations
                 result = MessageBox.Show("Please indicate how many individuals you want to sample from the FISHERY.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
                 ' Cancel closes the form with blnOK still False, so the caller treats the dialog
                 ' as abandoned.
-                If result = MsgBoxResult.Cancel Then
+                If result = DialogResult.Cancel Then
                     Me.Close()
                 End If
                 Exit Sub
             End If
         Catch
             result = MessageBox.Show("The number of individuals to sample from the FISHERY is not a valid number.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
-            If result = MsgBoxResult.Cancel Then
+            If result = DialogResult.Cancel Then
                 Me.Close()
             End If
             Exit Sub
@@ -91,7 +91,7 @@ Public Class frmControl100PercentSimulations
 
             If Control.NSimulations < 1 Then
                 result = MessageBox.Show("Please specify how many SIMULATIONS you would like to perform.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
-                If result = MsgBoxResult.Cancel Then
+                If result = DialogResult.Cancel Then
                     Me.Close()
                 End If
                 Exit Sub
@@ -99,7 +99,7 @@ Public Class frmControl100PercentSimulations
         Catch
             result = MessageBox.Show("Unable to determine how many simulations to perform.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
 
-            If result = MsgBoxResult.Cancel Then
+            If result = DialogResult.Cancel Then
                 Me.Close()
             End If
             Exit Sub
@@ -225,7 +225,7 @@ Public Class frmControl100PercentSimulations
         lblFolderSampleSizes.Enabled = True
     End Sub
 
-    Private Sub Label7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblFileSampleSizes.Click
+    Private Sub lblFileSampleSizes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblFileSampleSizes.Click
 
     End Sub
 

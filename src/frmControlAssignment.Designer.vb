@@ -42,7 +42,7 @@ Partial Class frmControlAssignment
         Me.txtOutputFile = New System.Windows.Forms.TextBox
         Me.cmdOutput = New System.Windows.Forms.Button
         Me.Label6 = New System.Windows.Forms.Label
-        Me.ControlSaveFileDialog_SampleSizes = New System.Windows.Forms.SaveFileDialog
+        Me.ControlSaveFileDialog = New System.Windows.Forms.SaveFileDialog
         Me.lblOutputFile = New System.Windows.Forms.Label
         Me.Label5 = New System.Windows.Forms.Label
         Me.panelOutputFile = New System.Windows.Forms.Panel
@@ -405,7 +405,7 @@ Partial Class frmControlAssignment
     Friend WithEvents txtOutputFile As System.Windows.Forms.TextBox
     Friend WithEvents cmdOutput As System.Windows.Forms.Button
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents ControlSaveFileDialog_SampleSizes As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents ControlSaveFileDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents lblOutputFile As System.Windows.Forms.Label
     Friend WithEvents lblFolderSampleSizes As System.Windows.Forms.Label
     Friend WithEvents lblFileSampleSizes As System.Windows.Forms.Label

@@ -5,7 +5,7 @@ Public Class frmControlAssignment
 
     Public Control As CGSISimulationControl
 
-    Private Sub frm100PercentSimulationsControl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmControlAssignment_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         blnOK = False
 
         radSameSampleSizes.Checked = True
@@ -35,7 +35,7 @@ Public Class frmControlAssignment
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
 
 
-        Dim result As MsgBoxResult
+        Dim result As DialogResult
         'get the number of individuals to sample from the MIXTURE (FISHERY)
         Try
             ' CInt throws on text that is not numeric, which sends control to the Catch below.
@@ -43,14 +43,14 @@ Public Class frmControlAssignment
             Control.NMixture = CInt(txtNMixture.Text)
             If Control.NMixture < 1 Then
                 result = MessageBox.Show("Please indicate how many individuals you want to sample from the FISHERY.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
-                If result = MsgBoxResult.Cancel Then
+                If result = DialogResult.Cancel Then
                     Me.Close()
                 End If
                 Exit Sub
             End If
         Catch
             result = MessageBox.Show("The number of individuals to sample from the FISHERY is not a valid number.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
-            If result = MsgBoxResult.Cancel Then
+            If result = DialogResult.Cancel Then
                 Me.Close()
             End If
             Exit Sub
@@ -63,7 +63,7 @@ Public Class frmControlAssignment
             ' At least one simulation is required.
             If Control.NSimulations < 1 Then
                 result = MessageBox.Show("Please specify how many SIMULATIONS you would like to perform.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
-                If result = MsgBoxResult.Cancel Then
+                If result = DialogResult.Cancel Then
                     Me.Close()
                 End If
                 Exit Sub
@@ -80,9 +80,9 @@ Public Class frmControlAssignment
         Else
             ' A folder picked with the Select button takes priority. Otherwise the output goes in
             ' the baseline file's folder, which is the folder that Load shows by default.
-            If ControlSaveFileDialog_SampleSizes.FileName <> "" Then
+            If ControlSaveFileDialog.FileName <> "" Then
                 Dim di As System.IO.DirectoryInfo
-                di = System.IO.Directory.GetParent(ControlSaveFileDialog_SampleSizes.FileName)
+                di = System.IO.Directory.GetParent(ControlSaveFileDialog.FileName)
                 Control.strOutFile = di.FullName & "\" & txtOutputFile.Text
             Else
                 Dim di As System.IO.DirectoryInfo
@@ -121,19 +121,19 @@ Public Class frmControlAssignment
     End Sub
 
     Private Sub cmdOutput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOutput.Click
-        With ControlSaveFileDialog_SampleSizes
+        With ControlSaveFileDialog
             .Filter = "Text file | *.txt"
             .OverwritePrompt = True
             .Title = "Specify a file to save OUTPUT to"
             .ShowDialog()
         End With
 
-        If ControlSaveFileDialog_SampleSizes.FileName <> "" Then
+        If ControlSaveFileDialog.FileName <> "" Then
             ' The text box holds only the file name. The folder stays in the dialog's FileName and
             ' is joined back to the name in cmdOK_Click.
-            txtOutputFile.Text = kalinowski_library.Strings.Strings_FileNameFromPath(ControlSaveFileDialog_SampleSizes.FileName)
+            txtOutputFile.Text = kalinowski_library.Strings.Strings_FileNameFromPath(ControlSaveFileDialog.FileName)
             Dim di As System.IO.DirectoryInfo
-            di = System.IO.Directory.GetParent(ControlSaveFileDialog_SampleSizes.FileName)
+            di = System.IO.Directory.GetParent(ControlSaveFileDialog.FileName)
             lblOutputFolder.Text = di.Name
         End If
     End Sub
@@ -170,7 +170,7 @@ Public Class frmControlAssignment
         lblFolderSampleSizes.Enabled = True
     End Sub
 
-    Private Sub Label7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblFileSampleSizes.Click
+    Private Sub lblFileSampleSizes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblFileSampleSizes.Click
 
     End Sub
 
@@ -184,12 +184,12 @@ Public Class frmControlAssignment
 
     End Sub
 
-    Private Sub ControlSaveFileDialog_SampleSizes_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ControlSaveFileDialog_SampleSizes.FileOk
+    Private Sub ControlSaveFileDialog_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ControlSaveFileDialog.FileOk
 
     End Sub
 
     Private Sub cmdSelectMixtureProportionsFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSelectMixtureProportionsFile.Click
-        Dim strFisheryBuiler As New System.Text.StringBuilder
+        Dim strFisheryBuilder As New System.Text.StringBuilder
         Dim i As Integer
 
         'allow user to select an INPUT file for the FISHERY information
@@ -217,10 +217,10 @@ Public Class frmControlAssignment
             ' PopIDs order. Padding lines the IDs up in one column, and "0.####" prints 0.5 as
             ' "0.5" and 0.12345 as "0.1235".
             For i = 0 To Control.Baseline.NPops - 1
-                strFisheryBuiler.Append(Control.Baseline.PopIDs(i).PadRight(Control.Baseline.MaxLengthPopRUID) & vbTab & Format(Control.FisheryProportionsControl(i), "0.####") & vbCrLf)
+                strFisheryBuilder.Append(Control.Baseline.PopIDs(i).PadRight(Control.Baseline.MaxLengthPopRUID) & vbTab & Format(Control.FisheryProportionsControl(i), "0.####") & vbCrLf)
             Next
 
-            txtMixtureProportions.Text = strFisheryBuiler.ToString
+            txtMixtureProportions.Text = strFisheryBuilder.ToString
         End If
 
         ' When the fishery file sets a sample size of 2 or more, that value is shown and locked.

@@ -45,7 +45,7 @@ Public Class frmControlRealisticFisherySimulations
     '-- will perform the simulation
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Dim dInfo As System.IO.DirectoryInfo
-        Dim response As MsgBoxResult
+        Dim response As DialogResult
 
         Try
             ' CInt rounds rather than truncates. Blank or non-numeric text throws into the Catch
@@ -55,14 +55,14 @@ Public Class frmControlRealisticFisherySimulations
                 response = MessageBox.Show("Please indicate how many individuals you want to sample from the FISHERY.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
                 ' Cancel closes the form with blnOK still False. OK leaves it open so the value
                 ' can be corrected.
-                If response = MsgBoxResult.Cancel Then
+                If response = DialogResult.Cancel Then
                     Me.Close()
                 End If
                 Exit Sub
             End If
         Catch
             response = MessageBox.Show("The number of individuals to sample from the FISHERY is not a valid number.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
-            If response = MsgBoxResult.Cancel Then
+            If response = DialogResult.Cancel Then
                 Me.Close()
             End If
             Exit Sub
@@ -74,7 +74,7 @@ Public Class frmControlRealisticFisherySimulations
 
             If Control.NSimulations < 1 Then
                 response = MessageBox.Show("Please specify how many SIMULATIONS you would like to perform.", "ONCOR - 100% Simulation", MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
-                If response = MsgBoxResult.Cancel Then
+                If response = DialogResult.Cancel Then
                     Me.Close()
                 End If
                 Exit Sub
@@ -94,8 +94,8 @@ Public Class frmControlRealisticFisherySimulations
         ' Only the folder of the save dialog's choice is used. The name always comes from the text
         ' box, which may have been edited after the dialog. With no dialog choice, the output goes
         ' in the same folder as the baseline control file.
-        If ControlSaveFileDialog_SampleSizes.FileName <> "" Then
-            dInfo = System.IO.Directory.GetParent(ControlSaveFileDialog_SampleSizes.FileName)
+        If ControlSaveFileDialog.FileName <> "" Then
+            dInfo = System.IO.Directory.GetParent(ControlSaveFileDialog.FileName)
             Control.strOutFile = dInfo.FullName & "\" & txtOutputFile.Text
         Else
             dInfo = System.IO.Directory.GetParent(Control.Baseline.FileName)
@@ -131,16 +131,16 @@ Public Class frmControlRealisticFisherySimulations
     'Allows user to find a file or folder for OUTPUT to be saved too
     Private Sub cmdOutput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOutput.Click
         Dim dInfo As System.IO.DirectoryInfo
-        With ControlSaveFileDialog_SampleSizes
+        With ControlSaveFileDialog
             .Filter = "Text file | *.txt"
             .OverwritePrompt = True
             .Title = "Specify a file to save OUTPUT to"
             .ShowDialog()
         End With
 
-        If ControlSaveFileDialog_SampleSizes.FileName <> "" Then
-            txtOutputFile.Text = kalinowski_library.Strings.Strings_FileNameFromPath(ControlSaveFileDialog_SampleSizes.FileName)
-            dInfo = System.IO.Directory.GetParent(ControlSaveFileDialog_SampleSizes.FileName)
+        If ControlSaveFileDialog.FileName <> "" Then
+            txtOutputFile.Text = kalinowski_library.Strings.Strings_FileNameFromPath(ControlSaveFileDialog.FileName)
+            dInfo = System.IO.Directory.GetParent(ControlSaveFileDialog.FileName)
             lblOutputFolder.Text = dInfo.Name
         End If
     End Sub
@@ -178,7 +178,7 @@ Public Class frmControlRealisticFisherySimulations
         lblFolderSampleSizes.Enabled = True
     End Sub
 
-    Private Sub Label7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblFileSampleSizes.Click
+    Private Sub lblFileSampleSizes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblFileSampleSizes.Click
 
     End Sub
 
@@ -190,7 +190,7 @@ Public Class frmControlRealisticFisherySimulations
         lblFolderSampleSizes.Enabled = False
     End Sub
 
-    Private Sub ControlSaveFileDialog_SampleSizes_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ControlSaveFileDialog_SampleSizes.FileOk
+    Private Sub ControlSaveFileDialog_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ControlSaveFileDialog.FileOk
 
     End Sub
 
@@ -199,7 +199,7 @@ Public Class frmControlRealisticFisherySimulations
         Dim dInfo As System.IO.DirectoryInfo
         Dim i As Integer
 
-        'Open the select pops dialog box
+        'allow user to select an INPUT file for the FISHERY information
         With ControlOpenFileDialog_Fishery
             .Filter = "Text file | *.txt"
             .CheckPathExists = True

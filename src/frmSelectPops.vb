@@ -1,8 +1,5 @@
 Option Explicit On 
 
-Imports PelraTo.FileIO
-Imports PelraTo.Misc
-
 Public Class frmSelectPops
     'This form is designed to be used by the simulate genotypes routine to determine
     'the source populations for the simulated individuals, in the case of a hybrid
