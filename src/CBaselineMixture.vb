@@ -541,9 +541,9 @@ Public Class CBaselineMixture
                                     ' < 0 and raises error 9999.
                                     If dblGenotypeProb < 0 Then Err.Raise(9999)
                             End Select
-                            mProbMultiLocus(i, j) = mProbMultiLocus(i, j) * dblGenotypeProb
 
                         End If
+                        mProbMultiLocus(i, j) = mProbMultiLocus(i, j) * dblGenotypeProb
                     End If
                 Next k
 

@@ -26,6 +26,15 @@ Public Class MixtureJobTests
         ' PopC is untyped at Ots4 (alleles 200, 204, 208, 212). Its PopC-like mixture fish carry
         ' 208, which PopA rarely has, and PopA's carry 200.
         Assert.True(Data.AlleleFrequenciesEstimated(2, 3, 2) > Data.AlleleFrequenciesEstimated(2, 3, 0))
+        ' Those frequencies score PopC at Ots4: doubled, they make fish01's (200/212) probability
+        ' under PopC four times as large, and leave PopA's alone.
+        Dim Before(,) As Double = Data.ProbabilityMultilocusGenotypesFromBaseline("RM")
+        For a As Integer = 0 To Data.NAlleles(3) - 1
+            Data.AlleleFrequenciesEstimated(2, 3, a) *= 2
+        Next
+        Dim After(,) As Double = Data.ProbabilityMultilocusGenotypesFromBaseline("RM")
+        Assert.Equal(4.0, After(0, 2) / Before(0, 2), 9)
+        Assert.Equal(Before(0, 0), After(0, 0))
     End Sub
 
     <Fact>
