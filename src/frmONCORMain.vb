@@ -781,14 +781,7 @@ Public Class frmONCORMain
         ReDim i2DNSim_ByNPops(mData.NPops - 1, nNumSimulations - 1)
         If mData.NGroups > 0 Then ReDim i2DNSim_ByNGroups(mData.NGroups - 1, nNumSimulations - 1)
         For i = 0 To nNumSimulations - 1
-            Dim bData As CBaselineMixture
-            If control.SampleSizesSameAsBaseline = True Then
-                bData = mData.NewBaselineMixtureBootstrapped("ANDERSON", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture)
-                MixtureEstimate = bData.MixtureEstimates_EM("ANDERSON")
-            Else
-                bData = mData.NewBaselineMixtureBootstrapped("RV", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture)
-                MixtureEstimate = bData.MixtureEstimates_EM("RM")
-            End If
+            MixtureEstimate = RealisticFisheryEstimate(control)
             For j = 0 To mData.NPops - 1
                 i2DNSim_ByNPops(j, i) = MixtureEstimate(j)
             Next
@@ -886,6 +879,17 @@ Public Class frmONCORMain
         lblStatus.Text = "Ready"
     End Sub
     ''' <summary>
+    ''' One realistic fishery simulation, shared by the summary and raw outputs: a baseline and
+    ''' mixture bootstrapped from the control's fishery, and the mixture's EM estimate. The bootstrap
+    ''' and EM tags follow SampleSizesSameAsBaseline.
+    ''' </summary>
+    Private Function RealisticFisheryEstimate(ByVal control As CGSISimulationControl) As Double()
+        If control.SampleSizesSameAsBaseline = True Then
+            Return mData.NewBaselineMixtureBootstrapped("ANDERSON", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture).MixtureEstimates_EM("ANDERSON")
+        End If
+        Return mData.NewBaselineMixtureBootstrapped("RV", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture).MixtureEstimates_EM("RM")
+    End Function
+    ''' <summary>
     ''' Writes every population and group estimate of every simulation, with the rescaled parametric
     ''' value beside each one.
     ''' </summary>
@@ -923,15 +927,7 @@ Public Class frmONCORMain
         Dim Stratum_GroupsProportions() As Double
         If mData.NGroups > 0 Then Stratum_GroupsProportions = mData.SumOverGroups(stockProportions)
         For iSim = 1 To nNumSimulations
-            ' As in the summary version, the bootstrap and EM tags follow SampleSizesSameAsBaseline.
-            Dim bsData As CBaselineMixture
-            If control.SampleSizesSameAsBaseline = True Then
-                bsData = mData.NewBaselineMixtureBootstrapped("ANDERSON", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture)
-                mixtureEstimate = bsData.MixtureEstimates_EM("ANDERSON")
-            Else
-                bsData = mData.NewBaselineMixtureBootstrapped("RV", control.FisheryProportionsControl, control.SampleSizesControl, control.NMixture)
-                mixtureEstimate = bsData.MixtureEstimates_EM("RM")
-            End If
+            mixtureEstimate = RealisticFisheryEstimate(control)
             Dim data As String = ""
             For i = 0 To mData.NPops - 1
                 data = data & mData.PopIDs(i) & vbTab & stockProportions(i) & vbTab & Format(mixtureEstimate(i), "0.00000000") & vbCrLf
